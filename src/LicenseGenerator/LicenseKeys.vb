@@ -1,0 +1,1332 @@
+Option Strict Off
+Option Explicit On
+
+Namespace LicenseGenerator
+Module LicenseKeys
+	
+	'SERIAL NUMBER GENERATOR
+	
+	'Maximum lenght: 30 Char.
+
+	Public Function ComposeLicenseKey(ByVal e As String, ByVal u As String, ByVal lS As String, ByVal cM As ZalviRo.Main.BASEBORD_HDD_PROC_MAC_LABEL, ByVal iD As Short, ByVal ff As Double, ByVal cS As String) As String
+		'e:           COMPANY
+		'u:           USER
+		'lS:          LS
+		'cM:          BIOS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = ""
+		
+		fL = fL & lS
+		fL = fL & Chr(cM + 65)
+		fL = fL & Chr(iD + 64)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeLicenseKey = fL
+		
+	End Function
+	
+	Public Function ParseLicenseKey17(ByVal e As String, ByVal u As String, ByRef lS As String, ByRef cM As ZalviRo.Main.BASEBORD_HDD_PROC_MAC_LABEL, ByRef iD As Short, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'lS:          LS
+		'cM:          BIOS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 17 Then
+			ParseLicenseKey17 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseLicenseKey17 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, "", fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseLicenseKey17 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		lS = Mid(fL, 1, 10)
+		cM = Asc(Mid(fL, 11, 1)) - 65
+		iD = Asc(Mid(fL, 12, 1)) - 64
+		
+		ParseLicenseKey17 = 0
+		
+	End Function
+	
+	Public Function ComposeShortKey(ByVal e As String, ByVal u As String, ByVal lS As String, ByVal iD As Short, ByVal ff As Double, ByVal cS As String) As String
+		'e:           COMPANY
+		'u:           USER
+		'lS:          LS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = ""
+		Dim CS_Add As Double = 0
+		Dim fL_E As String
+		Dim fL_C As String = ""
+		
+		
+		fL = fL & lS
+		fL = fL & Chr(iD + 64)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeShortKey = fL
+		
+	End Function
+	
+	Public Function ParseKey16(ByVal e As String, ByVal u As String, ByRef lS As String, ByRef iD As Short, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'lS:          LS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String
+		Dim CS_Add As Double = 0
+		Dim fL_C As String = ""
+		
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 16 Then
+			ParseKey16 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseKey16 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, Left(fL, 2), fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseKey16 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		lS = Mid(fL, 1, 10)
+		iD = Asc(Mid(fL, 11, 1)) - 64
+		
+		ParseKey16 = 0
+	End Function
+	
+	'SERIAL NUMBER GENERATOR *********************************************************
+	'=========================================================================
+	'Crea/Muestra Serie - No se puede usar UNIQUE - DataBank propietario
+	Public Function ComposeKeyWithPadding(ByVal e As String, ByVal u As String, ByVal lS As String, ByVal cM As ZalviRo.Main.BASEBORD_HDD_PROC_MAC_LABEL, ByVal iD As Short, ByVal ff As Double, ByVal cS As String, Optional ByVal sU As String = "AAA") As String
+		'e:           COMPANY
+		'u:           USER
+		'lS:          LS
+		'cM:          BIOS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		'sU:          X (X>=1) Letras Aleatodias para futuro uso
+		
+		Dim fL As String = ""
+		
+		fL = fL & lS
+		fL = fL & Chr(cM + 65)
+		fL = fL & Chr(iD + 64)
+		fL = fL & Right("AAA" & sU, 3)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeKeyWithPadding = fL
+		
+	End Function
+	
+	Public Function ParseKey20(ByVal e As String, ByVal u As String, ByRef lS As String, ByRef cM As ZalviRo.Main.BASEBORD_HDD_PROC_MAC_LABEL, ByRef iD As Short, ByRef sU As String, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'lS:          LS
+		'cM:          BIOS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 20 Then
+			ParseKey20 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseKey20 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, "", fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseKey20 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		lS = Mid(fL, 1, 10)
+		cM = Asc(Mid(fL, 11, 1)) - 65
+		iD = Asc(Mid(fL, 12, 1)) - 64
+		sU = Mid(fL, 13, 3)
+		
+		ParseKey20 = 0
+		Exit Function
+	End Function
+	
+	'SERIAL NUMBER GENERATOR *********************************************************
+	'=========================================================================
+	'CheckSum basado constante
+	Public Function ComposeKeyWithSuffix(ByVal e As String, ByVal u As String, ByVal lS As String, ByVal iD As Short, ByVal sU As String, ByVal ff As Double, ByVal cS As String) As String
+		'e:           COMPANY
+		'u:           USER
+		'lS:          LS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = ""
+		Dim CS_Add As Double = 0
+		Dim fL_E As String
+		Dim fL_C As String = ""
+		
+		
+		fL = fL & lS
+		fL = fL & Chr(iD + 64)
+		fL = fL & Right("AAA" & sU, 3)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeKeyWithSuffix = fL
+		
+	End Function
+	
+	Public Function ParseKey19(ByVal e As String, ByVal u As String, ByRef lS As String, ByRef iD As Short, ByRef sU As String, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'lS:          LS
+		'iD:          BASEBORD
+		'ff:          FUNCTIONNUMBER (Password)
+		'cS:          CheckSumSeed
+		
+		Dim fL As String
+		Dim CS_Add As Double = 0
+		Dim fL_C As String = ""
+		
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 19 Then
+			ParseKey19 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseKey19 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, Left(fL, 2), fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseKey19 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		lS = Mid(fL, 1, 10)
+		iD = Asc(Mid(fL, 11, 1)) - 64
+		sU = Mid(fL, 12, 3)
+		
+		ParseKey19 = 0
+	End Function
+	
+	'Serial maximo 30 u 33 caracteres + 1 ó 2
+	Public Function ComposeTailKey(ByVal e As String, ByVal u As String, ByVal ff As Double, ByVal iD As Short, ByVal cS As String, ByVal sU As String) As String
+		'e:           COMPANY
+		'u:           USER
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'cS:          CheckSumSeed
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso
+		
+		Dim fL As String
+		fL = ""
+		
+		fL = fL & Chr(iD + 64)
+		fL = fL & Right("AAAAAAAAAAAAAAAAAAAAA" & sU, 20)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeTailKey = fL
+		
+	End Function
+	
+	Public Function ParseKey26(ByVal e As String, ByVal u As String, ByRef iD As Short, ByRef sU As String, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso
+		'cS:          CheckSumSeed
+		
+		Dim fL As String
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 26 Then
+			ParseKey26 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseKey26 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, "", fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseKey26 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		iD = Asc(Mid(fL, 1, 1)) - 64
+		sU = Mid(fL, 2, 20)
+		
+		ParseKey26 = 0
+		
+	End Function
+	
+	Public Function ComposeKey27(ByVal e As String, ByVal u As String, ByVal iD As Short, ByVal sU As String, ByVal ff As Double, ByVal cS As String) As String
+		'e:           COMPANY
+		'u:           USER
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = ""
+		Dim CS_Add As Double = 0
+		Dim fL_E As String
+		Dim fL_C As String = ""
+		
+		fL = fL & "A"
+		fL = fL & Right("AAAAAAAAAAAAAAAAAAAA" & sU, 20)
+		fL = fL & Chr(iD + 64)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e & "A", u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeKey27 = fL
+		
+	End Function
+	
+	Public Function ParseKey27(ByVal e As String, ByVal u As String, ByRef iD As Short, ByRef sU As String, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso
+		'cS:          CheckSumSeed
+		
+		Dim fL As String = ""
+		Dim CS_Add As Double = 0
+		Dim fL_E As String
+		Dim fL_C As String = ""
+		Dim sBH As String = ""
+		
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 27 Then
+			ParseKey27 = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseKey27 = -2
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u & "A", Left(fL, 2), fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseKey27 = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		sBH = Mid(fL, 1, 1)
+		sU = Mid(fL, 2, 20)
+		iD = Asc(Mid(fL, 22, 1)) - 64
+		
+		ParseKey27 = 0
+		
+	End Function
+	
+	'SERIAL NUMBER GENERATOR
+	
+	Public Function ComposeFixedWidthKey(ByVal e As String, ByVal u As String, ByVal ff As Double, ByVal iD As Short, ByVal cS As String, ByVal sC As String, ByVal cDL As Integer, ByRef err As Integer) As String
+		Dim fL As String
+		'e:           COMPANY
+		'u:           USER
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'cS:          CheckSumSeed
+		'sC:          SERIAL CODE
+		'cDL:         CODE LENGTH
+		'err:         ERROR RESPONSE
+		
+		'Verificar Largo
+		If cDL < 1 Or cDL > 30 Then
+			err = -1
+			ComposeFixedWidthKey = ""
+			Exit Function
+		Else
+			If Len(sC) > cDL Then
+				err = -2
+				ComposeFixedWidthKey = ""
+				Exit Function
+			End If
+		End If
+		err = 0
+		
+		fL = ""
+		fL = fL & Chr(iD + 64)
+		fL = fL & sC.PadRight(cDL, "A"c)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e, u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		ComposeFixedWidthKey = fL
+		
+	End Function
+	
+	Public Function ParseFixedWidthKey(ByVal e As String, ByVal u As String, ByRef iD As Short, ByRef sU As String, ByVal cDL As Integer, ByVal ff As Double, ByVal cS As String) As Short
+		'e:           SERIAL
+		'u:           COMPANY
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'cDL:         SERIAL CODE LENGTH
+		'cS:          CheckSumSeed
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso;
+		
+		Dim fL As String
+		
+		fL = Replace(e, "-", "")
+		'Validar Largo
+		If Len(fL) <> cDL + 6 Then
+			ParseFixedWidthKey = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseFixedWidthKey = -2
+			Exit Function
+		End If
+		
+		If cDL < 1 Or cDL > 30 Then
+			ParseFixedWidthKey = -4
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u, "", fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseFixedWidthKey = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		iD = Asc(Mid(fL, 1, 1)) - 64
+		sU = Mid(fL, 2, cDL)
+		
+		ParseFixedWidthKey = 0
+		
+	End Function
+	
+	Public Function ComposeSegmentKey(ByVal e As String, ByVal u As String, ByVal iD As Short, ByVal sC As String, ByVal cDL As Integer, ByVal ff As Double, ByVal cS As String, ByRef err As Integer) As String
+		'e:           COMPANY
+		'u:           USER
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'sC:          SERIAL CODE
+		'cDL:         CODE LENGTH
+		'err:         error response number
+		'cS:          CheckSumSeed
+		
+		Dim CS_Add As Double = 0
+		Dim fL_C As String = ""
+		Dim fL As String = ""
+		
+		If cDL < 1 Or cDL > 30 Then
+			ComposeSegmentKey = ""
+			err = -1
+			Exit Function
+		End If
+		If Len(sC) > cDL Then
+			ComposeSegmentKey = ""
+			err = -2
+			Exit Function
+		End If
+		err = 0
+		
+		fL = fL & "A"
+		fL = fL & sC.PadRight(cDL, "A"c)
+		fL = fL & Chr(iD + 64)
+		
+		'Calc. CheckSum
+		Call ApplyChecksum(True, fL)
+		
+		'Encription
+		fL = EncodeWithKey(True, e & "A", u, fL, ff)
+		
+		'Char Checksum
+		fL = SubstituteLetters(True, fL, cS)
+		
+		ComposeSegmentKey = fL
+		
+	End Function
+	
+	Public Function ParseSegmentedKey(ByVal e As String, ByVal u As String, ByRef iD As Short, ByRef sU As String, ByVal cDL As Integer, ByVal ff As Double, ByVal cS As String) As Short
+
+		'e:           SERIAL
+		'u:           COMPANY
+		'ff:          FUNCTIONNUMBER (Password)
+		'iD:          BASEBORD
+		'cS:          CheckSumSeed
+		'cDL:         SERIAL CODE LENGTH
+		'sU:          X (X>=1) Letras Aleatorias para futuro uso;
+		
+		Dim fL As String = ""
+		Dim CS_Add As Double = 0
+		Dim fL_E As String
+		Dim fL_C As String = ""
+		Dim sBH As String = ""
+		
+		fL = Replace(e, "-", "")
+		
+		'Validar Largo
+		If Len(fL) <> 7 + cDL Then
+			ParseSegmentedKey = -1
+			Exit Function
+		End If
+		
+		'Check Checksum
+		fL = SubstituteLetters(False, fL, cS)
+		If Not HasOnlyUpperLetters(fL) Then
+			ParseSegmentedKey = -2
+			Exit Function
+		End If
+		
+		If cDL < 1 Or cDL > 30 Then
+			ParseSegmentedKey = -5
+			Exit Function
+		End If
+		
+		'Descripción
+		fL = EncodeWithKey(False, u & "A", Left(fL, 2), fL, ff)
+		
+		'Validar Codificación
+		If Not ApplyChecksum(False, fL) Then
+			ParseSegmentedKey = -3
+			Exit Function
+		End If
+		
+		'Retorna datos
+		fL = Left(fL, Len(fL) - 3)
+		
+		sBH = Mid(fL, 1, 1)
+		
+		sU = Mid(fL, 2, cDL)
+		iD = Asc(Mid(fL, 2 + cDL, 1)) - 64
+		
+		ParseSegmentedKey = 0
+		
+	End Function
+	
+	''*************************************************
+	''* FUNCIONES DE ENCRIPCION - DECRIPCION y CHECKSUM
+	''*************************************************
+	Public Function RandomLetters() As String
+		
+		Dim V As Integer
+		Dim i As Integer
+		Dim Rt As String = ""
+		
+		For i = 1 To 2
+			Do 
+				V = Int(Val(Right(Trim(Str(Rnd())), 2)) / 4)
+			Loop While Not (V >= 1 And V <= 26)
+			Rt = Rt & Chr(64 + Int(V))
+		Next 
+		RandomLetters = Rt
+		
+	End Function
+	
+	Public Function NextRandomValue() As Integer
+		
+		Dim WA As Double
+		'Busqueda de master seed
+		Dim WC As Double
+		Dim rD As Double
+		rD = 16777216 '2^24
+		
+		WA = HardwareLicense.LicenseHelper.DefaultRadix * 214013 + 2531011
+		WA = WA / rD
+		WC = (WA - Int(WA)) * rD
+		HardwareLicense.LicenseHelper.DefaultRadix = Val(Replace(Str(WC), ".", ""))
+		
+		If InStr(1, Str(WC), "E") <> 0 Then
+			MsgBox("Random sequence Error (1)", MsgBoxStyle.Critical, HardwareLicense.LicenseHelper.RawHardwareCode)
+		End If
+		
+		NextRandomValue = Val(Right(Trim(Str(WC)), 2))
+		
+	End Function
+	
+	Public Function EncodeWithKey(ByRef decod As Boolean, ByVal TestKey As String, ByVal sBH As String, ByVal csD As String, Optional ByRef ff As Double = 0) As String
+		'Encripta/Decripta TestKey + csD
+		'                   TestKey + sBH = Random Value
+		'sBH + csD:         Key word + SERIAL
+		'ff:                Password number
+		'Returned:          SERIAL
+		
+		Dim LisOnS As Integer
+		Dim FrcAndFS As String
+		Dim SerialNumberSeed As Integer
+		Dim Rt As String = ""
+		Dim nV() As Integer = Nothing
+		
+		'masterSeed
+		SerialNumberSeed = ComputeWeightedSum(TestKey)
+		
+		If ff = 0 Then
+			FrcAndFS = "123456789012345678901234"
+		Else
+			FrcAndFS = GenerateSeedString(ff)
+		End If
+		
+		If Not decod Then
+			'Decodificación
+			sBH = Left(csD, 2)
+			csD = Mid(csD, 3)
+		End If
+		
+		HardwareLicense.LicenseHelper.DefaultRadix = Val(Asc(Mid(sBH, 1, 1)) * 255 & "") + Asc(Mid(sBH, 2, 1)) + SerialNumberSeed
+		
+		'Sólo se puede pasar caracteres de A-Z
+		Call ToLetterCodes(csD, nV)
+		
+		If decod Then
+			For LisOnS = 1 To UBound(nV)
+				nV(LisOnS) = nV(LisOnS) + NextRandomValue + KeyCharCode(TestKey, LisOnS) + KeyCharCode(FrcAndFS, LisOnS)
+				Do While nV(LisOnS) > 26
+					nV(LisOnS) = nV(LisOnS) - 26
+				Loop 
+			Next 
+		Else
+			For LisOnS = 1 To UBound(nV)
+				nV(LisOnS) = nV(LisOnS) - NextRandomValue - KeyCharCode(TestKey, LisOnS) - KeyCharCode(FrcAndFS, LisOnS)
+				Do While nV(LisOnS) <= 0
+					nV(LisOnS) = nV(LisOnS) + 26
+				Loop 
+			Next 
+		End If
+		
+		Call FromLetterCodes(csD, nV)
+		
+		If decod Then
+			Rt = sBH & csD
+		Else
+			Rt = csD
+		End If
+		
+		EncodeWithKey = Rt
+		
+	End Function
+	
+	Public Sub ToLetterCodes(ByRef s As String, ByRef V() As Integer)
+		Dim i As Integer
+		
+		ReDim V(Len(s))
+		For i = 1 To Len(s)
+			V(i) = Asc(Mid(s, i, 1)) - 64
+		Next 
+	End Sub
+	
+	Public Sub FromLetterCodes(ByRef s As String, ByRef V() As Integer)
+		Dim i As Integer
+		Dim Largo As Integer = 0
+		
+		s = ""
+		For i = 1 To UBound(V)
+			s = s & Chr(V(i) + 64)
+		Next 
+	End Sub
+	
+	Public Function ApplyChecksum(ByRef decod As Boolean, ByRef Str_Renamed As String) As Boolean
+		'Calcula y Agrega vs Valida CheckSum
+		
+		Dim i As Integer
+		Dim StrON As Boolean = False
+		Dim CheckSumAdd As Double
+		
+		If Not decod AndAlso Len(Str_Renamed) <= 3 Then
+			'str too short.
+			ApplyChecksum = False
+		Else
+			'CheckSum Addition
+			For i = 1 To Len(Str_Renamed) - IIf(decod, 0, 3)
+				CheckSumAdd = CheckSumAdd + (Asc(Mid(Str_Renamed, i, 1)) - 64) * i
+			Next 
+			
+			If decod Then
+				'Important to have only letters
+				Str_Renamed = Str_Renamed & ZalviRo.Main.NumToAbc(CheckSumAdd, 3)
+			Else
+				If CheckSumAdd = ZalviRo.Main.AbcToNum(Right(Str_Renamed, 3)) Then
+					ApplyChecksum = True
+				Else
+					ApplyChecksum = False
+				End If
+			End If
+		End If
+		
+	End Function
+	
+	Public Function HasOnlyUpperLetters(ByRef Str_Renamed As String) As Boolean
+		'Valida String
+		'Only letters A..Z and "-"
+		
+		Dim i As Short
+		
+		For i = 1 To Len(Str_Renamed)
+			If Not Mid(Str_Renamed, i, 1) = "-" Then
+				If Not (Asc(Mid(Str_Renamed, i, 1)) >= 65 And Asc(Mid(Str_Renamed, i, 1)) <= 90) Then
+					HasOnlyUpperLetters = False
+					Exit Function
+				End If
+			End If
+		Next i
+		
+		HasOnlyUpperLetters = True
+		
+	End Function
+	
+	Public Function GenerateSeedString(Optional ByRef ctr As Double = 0) As String
+		'Returns a 24 digits password
+		
+		Dim LisOnS As Integer
+		Dim FrcAndS As String
+		
+		' random password = based on the current date and time
+		If ctr = 0 Then
+			HardwareLicense.LicenseHelper.DefaultRadix = (Year(Today) * 365 + Month(Today) * 30 + Day(Today) * 24 * 60 * 60 + DateAndTime.Timer * 100)
+		Else
+			HardwareLicense.LicenseHelper.DefaultRadix = ctr
+		End If
+		
+Re_Do: 
+		LisOnS = NextRandomValue
+		Do While LisOnS > 16
+			LisOnS = LisOnS - 16
+		Loop 
+		If LisOnS >= 1 And LisOnS <= 16 Then
+			If LisOnS >= 1 And LisOnS <= 9 Then
+				FrcAndS = Trim(Str(LisOnS))
+			ElseIf LisOnS = 10 Then 
+				FrcAndS = "0"
+			Else
+				FrcAndS = Chr(65 + LisOnS - 11)
+			End If
+			If Right(GenerateSeedString, 1) <> FrcAndS And CountOccurrences(GenerateSeedString, FrcAndS) <= 2 Then
+				GenerateSeedString = GenerateSeedString & FrcAndS
+			End If
+		End If
+		If Len(GenerateSeedString) <> 24 Then GoTo Re_Do
+		
+	End Function
+	
+	Public Function CountOccurrences(ByVal e As String, ByVal sP As String) As Short
+		
+		Dim i, LenT, szs As Short
+		
+		LenT = Len(sP)
+		For i = 1 To Len(e)
+			If Mid(e, i, LenT) = sP Then
+				szs = szs + 1
+			End If
+		Next i
+		
+		CountOccurrences = szs
+		
+	End Function
+	
+	Private Function KeyCharCode(ByVal pD As String, ByVal i As Integer) As Integer
+		
+		Dim Indc As Integer
+		Dim sr As Integer
+		
+		Indc = i
+		sr = 0
+		If Len(pD) > 5 Then
+			Do While Len(pD) < Indc
+				Indc = Indc - Len(pD)
+			Loop 
+			sr = Asc(Mid(pD, Indc, 1))
+		End If
+		
+		KeyCharCode = sr
+		
+	End Function
+	
+	Public Function ComputeWeightedSum(ByVal Str_Renamed As String) As Integer
+		
+		Dim i As Short
+		Dim CkSumCodig As Integer
+		
+		For i = 1 To Len(Str_Renamed)
+			CkSumCodig = CkSumCodig + Asc(Mid(Str_Renamed, i, 1)) * i
+		Next i
+		
+		ComputeWeightedSum = CkSumCodig
+		
+	End Function
+	
+	Public Function DeriveTwoLetterCode(ByVal pD As String) As String
+		'Produce SBH Y cSL
+		'Requires:       pD.
+		'Ensures:        Retorna un string de LONG = 2, con
+		'                Caracteres = LETRAS (A..Z)
+		
+		Dim bD As String
+		Dim Rev As Integer
+		
+		HardwareLicense.LicenseHelper.DefaultRadix = ComputeWeightedSum(pD)
+		
+		bD = ""
+		Do While Len(bD) <> 2
+			Rev = NextRandomValue
+			Do While Rev > 26
+				Rev = Rev - 26
+			Loop 
+			If Rev >= 1 And Rev <= 26 Then
+				bD = bD & Chr(Rev + 64)
+			End If
+		Loop 
+		
+		DeriveTwoLetterCode = bD
+		
+	End Function
+	
+	Public Function ValidateCharacters(ByVal pD As String) As Short
+		
+		Dim i As Short
+		Dim ErrorID As Short
+		
+		ErrorID = 0
+		For i = 1 To Len(pD)
+			If (Asc(Mid(pD, i, 1)) >= 65 And Asc(Mid(pD, i, 1)) <= 90) Or (Asc(Mid(pD, i, 1)) >= 48 And Asc(Mid(pD, i, 1)) <= 57) Then
+				If InStr(1, Mid(pD, i + 1), Mid(pD, i, 1)) > 0 Then
+					ErrorID = -2
+					Exit For
+				End If
+			Else
+				ErrorID = -1
+				Exit For
+			End If
+		Next i
+		
+		If pD = "" Then ErrorID = -3
+		ValidateCharacters = ErrorID
+		
+	End Function
+	
+	Public Function SubstituteLetters(ByVal decod As Boolean, ByRef pD As String, ByRef bD As String) As String
+		
+		'Requires:       bD and pD String, only contains A..Z char.
+		'decod:          codifies if true and decodes if false
+		
+		Dim bMV As String
+		Dim i As Short
+		Dim Pos As Short
+		
+		Dim Retu As String
+		
+		bMV = ""
+		For i = Asc("A") To Asc("Z")
+			bMV = bMV & Chr(i)
+		Next 
+		
+		Retu = ""
+		If decod Then
+			For i = 1 To Len(pD)
+				Pos = InStr(1, bMV, Mid(pD, i, 1))
+				If Pos > 0 Then
+					Retu = Retu & Mid(bD, Pos, 1)
+				Else
+					Retu = Retu & Mid(pD, i, 1)
+				End If
+			Next 
+		Else
+			For i = 1 To Len(pD)
+				Pos = InStr(1, bD, Mid(pD, i, 1))
+				If Pos > 0 Then
+					Retu = Retu & Mid(bMV, Pos, 1)
+				Else
+					Retu = Retu & Mid(pD, i, 1)
+				End If
+			Next 
+		End If
+		
+		SubstituteLetters = Retu
+	End Function
+	
+	Public Function ScrambleString(ByVal decod As Boolean, ByVal pD As String, Optional ByRef sBH As String = "") As String
+		'Encripta/Decripta pD
+		'         pD + sBH = Random Value
+		'sBH:               En decod Key word
+		'Retorna:           SERIAL
+		
+		Dim u As Short
+		Dim i As Short
+		Dim Rir As String
+		Dim KeyLetters As String
+		Dim Enc As New Collection
+		
+		Rir = pD
+		If Rir = "" Then
+			ScrambleString = ""
+			Exit Function
+		End If
+		
+		If decod Then
+			If sBH = "" Then
+				KeyLetters = RandomLetters
+			Else
+				KeyLetters = sBH
+			End If
+		Else
+			KeyLetters = Left(Rir, 2)
+			Rir = Mid(Rir, 3)
+		End If
+		
+		Dim nI As Short = Len(Rir)
+		HardwareLicense.LicenseHelper.DefaultRadix = Val(Asc(Mid(KeyLetters, 1, 1)) * 255 & "") + Asc(Mid(KeyLetters, 2, 1))
+		
+		i = 0
+		Do While 100 >= i
+			u = Int(NextRandomValue)
+			Do While u > nI
+				u = u - nI
+			Loop 
+			If u = 0 Then u = 1
+			i = i + 1
+			Enc.Add(u)
+		Loop
+		
+		
+		Dim InI As Short
+		Dim lslP As Short
+		If decod Then
+			For i = 1 To 50
+				InI = Enc.Item(i)
+				lslP = Enc.Item(i + 50)
+				Rir = SwapCharacters(Rir, InI, lslP)
+			Next i
+			Rir = KeyLetters & Rir
+		Else
+			For i = 50 To 1 Step -1
+				lslP = Enc.Item(i)
+				InI = Enc.Item(i + 50)
+				Rir = SwapCharacters(Rir, lslP, InI)
+			Next i
+		End If
+		
+		ScrambleString = Rir
+	End Function
+	
+	Public Function SwapCharacters(ByRef llgw As String, ByRef InI As Short, ByRef lslP As Short) As String
+		'Swap
+		Dim ChI As String
+		Dim Chj As String
+		Dim StrW As String
+		
+		If InI = lslP Then
+			SwapCharacters = llgw
+			Exit Function
+		Else
+			ChI = Mid(llgw, InI, 1)
+			Chj = Mid(llgw, lslP, 1)
+			StrW = Left(llgw, InI - 1) & Chj & Mid(llgw, InI + 1)
+			StrW = Left(StrW, lslP - 1) & ChI & Mid(StrW, lslP + 1)
+			SwapCharacters = StrW
+		End If
+	End Function
+	
+	''*************************************************
+	''* FIRMAS VALIDACION GATEWAY
+	''*************************************************
+	
+	Public Sub SyncSeedState()
+		
+		Dim Orig_Num_Rnd_Gen As String
+		Dim Envi_Num_Rnd_Gen As String
+		
+		Orig_Num_Rnd_Gen = HardwareLicense.LicenseHelper.AccessAppSetting("G", "MIDSD", "")
+		Envi_Num_Rnd_Gen = RandomLetters
+		If Orig_Num_Rnd_Gen = Envi_Num_Rnd_Gen Then
+			Envi_Num_Rnd_Gen = RandomLetters
+			If Orig_Num_Rnd_Gen = Envi_Num_Rnd_Gen Then
+				Envi_Num_Rnd_Gen = RandomLetters
+			End If
+		End If
+		
+		HardwareLicense.LicenseHelper.AccessAppSetting("S", "MIDSD", Envi_Num_Rnd_Gen)
+	End Sub
+	
+	Public Function ReadLicenseFile1(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String) As String
+		'Input: Escr_Lect as boolean (True-Read, False-Write)
+		'           'True: Read=Lecture, False: Write=Ecriture
+		'       xF as string (String que contiene la KEY(X) del archivo)
+		'       Path_Renamed as string (Ruta donde el archivo se encuentra)
+		'Function:  Escribir y leer un archivo codificado con SERIAL.SERIAL
+		'           Hasta 2 licencias.
+		
+		On Error GoTo Error1
+		
+		Dim FilesM3 As Short
+		Dim Pat_SCSII As String
+		
+		If Right(Path_Renamed, 1) = "\" Then
+			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		Else
+			Pat_SCSII = Path_Renamed
+		End If
+		
+		FilesM3 = FreeFile()
+		If Escr_Lect Then
+			'Leer Archivo
+			If Len(Dir(Pat_SCSII & "\RCKLIC1.DLL", FileAttribute.Normal)) <> 0 Then
+				FileOpen(FilesM3, Pat_SCSII & "\RCKLIC1.DLL", OpenMode.Input)
+				Input(FilesM3, xF)
+				FileClose(FilesM3)
+				xF = ConvertLicenseData1(xF, False)
+				If Len(xF) <> 19 Then
+					Call SetAttr(Pat_SCSII & "\RCKLIC1.DLL", FileAttribute.Normal)
+					Call Kill(Pat_SCSII & "\RCKLIC1.DLL")
+					xF = ""
+				End If
+			End If
+		Else
+			'Escribir archivo
+			Dim ED0O As String
+			ED0O = ConvertLicenseData1(xF, True)
+			FileOpen(FilesM3, Pat_SCSII & "\RCKLIC1.DLL", OpenMode.Output)
+			WriteLine(FilesM3, ED0O)
+			FileClose(FilesM3)
+		End If
+		
+Error1: 
+		Return xF
+		
+	End Function
+	
+	Public Function ConvertLicenseData1(ByVal xF As String, ByVal De_C_Od As Boolean) As String
+		'Input: Key as string (String que contiene la KEY(X) del archivo)
+		'       De_C_Od as boolean (True-Decoding, False-Coding)
+		'           'True: Decoding, False: Coding
+		
+		On Error GoTo Error1
+		
+		Dim ZK8C As String
+		Dim NKK4 As String
+		Dim ReIN9 As Double
+		
+		If De_C_Od Then
+			ZK8C = RandomLetters
+			ReIN9 = Second(TimeOfDay)
+			NKK4 = Replace(xF, "-", "") & GenerateSeedString(ReIN9)
+			ConvertLicenseData1 = ScrambleString(True, (NKK4), (ZK8C))
+		Else
+			If Len(xF) <> 42 Then
+				ConvertLicenseData1 = ""
+				Exit Function
+			End If
+			NKK4 = ScrambleString(False, xF)
+			NKK4 = Mid(NKK4, 1, 16)
+			ConvertLicenseData1 = ZalviRo.Main.PastDasIntoString(NKK4, "4444", "-")
+		End If
+		Exit Function
+		
+Error1: 
+		ConvertLicenseData1 = ""
+	End Function
+	
+	Public Function ReadLicenseFile2(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String) As String
+		'Input: Escr_Lect as boolean (True-Read, False-Write)
+		'           'True: Read=Lecture, False: Write=Ecriture
+		'       xF as string (String que contiene la KEY(X) del archivo)
+		'       Path_Renamed as string (Ruta donde el archivo se encuentra)
+		'Function:  Escribir y leer un archivo codificado con SERIAL.SERIAL
+		'           Hasta 2 licencias.
+		
+		On Error GoTo Error1
+		
+		Dim FilesM3 As Short
+		Dim Pat_SCSII As String
+		
+		If Right(Path_Renamed, 1) = "\" Then
+			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		Else
+			Pat_SCSII = Path_Renamed
+		End If
+		
+		FilesM3 = FreeFile()
+		If Escr_Lect Then
+			'Leer Archivo
+			If Len(Dir(Pat_SCSII & "\RCKLIC2.DLL", FileAttribute.Normal)) <> 0 Then
+				FileOpen(FilesM3, Pat_SCSII & "\RCKLIC2.DLL", OpenMode.Input)
+				Input(FilesM3, xF)
+				FileClose(FilesM3)
+				xF = ConvertLicenseData2(xF, False)
+				If Len(xF) <> 22 Then
+					Call SetAttr(Pat_SCSII & "\RCKLIC2.DLL", FileAttribute.Normal)
+					Call Kill(Pat_SCSII & "\RCKLIC2.DLL")
+					xF = ""
+				End If
+			End If
+		Else
+			'Escribir archivo
+			Dim ED0O As String
+			ED0O = ConvertLicenseData2(xF, True)
+			FileOpen(FilesM3, Pat_SCSII & "\RCKLIC2.DLL", OpenMode.Output)
+			WriteLine(FilesM3, ED0O)
+			FileClose(FilesM3)
+		End If
+		
+Error1: 
+		Return xF
+		
+	End Function
+	
+	Public Function ConvertLicenseData2(ByVal xF As String, ByVal De_C_Od As Boolean) As String
+		'Input: Key as string (String que contiene la KEY(X) del archivo)
+		'       De_C_Od as boolean (True-Decoding, False-Coding)
+		'           'True: Decoding, False: Coding
+		
+		On Error GoTo Error1
+		
+		Dim ZK8C As String
+		Dim NKK4 As String
+		Dim ReIN9 As Double
+		
+		If De_C_Od Then
+			ZK8C = RandomLetters
+			ReIN9 = Second(TimeOfDay)
+			NKK4 = Replace(xF, "-", "") & GenerateSeedString(ReIN9)
+			ConvertLicenseData2 = ScrambleString(True, (NKK4), (ZK8C))
+		Else
+			If Len(xF) <> 45 Then
+				ConvertLicenseData2 = ""
+				Exit Function
+			End If
+			NKK4 = ScrambleString(False, xF)
+			NKK4 = Mid(NKK4, 1, 19)
+			ConvertLicenseData2 = ZalviRo.Main.PastDasIntoString(NKK4, "4555", "-")
+		End If
+		Exit Function
+		
+Error1: 
+		ConvertLicenseData2 = ""
+	End Function
+	
+	Public Function ReadLicenseFile(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String, ByRef IdF As Short, ByRef IdA As Short) As String
+		'Input: 
+		'   Escr_Lect as boolean (True-Read, False-Write)
+		'   'True: Read=Lecture, False: Write=Ecriture
+		'   xF as string (String que contiene la KEY(X) del archivo)
+		'   Path_Renamed as string (Ruta donde el archivo se encuentra)
+		'   IdF,IdA As short (Para el FileNumber y su PADDING)
+		
+		Dim Pat_SCSII As String
+		Dim FilesM3 As Short
+		Dim Nom_SCSII As String = "RCKLIC" & Trim(Str(IdF)) & ".DLL"
+		On Error GoTo Error1
+		
+		If Right(Path_Renamed, 1) = "\" Then
+			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		Else
+			Pat_SCSII = Path_Renamed
+		End If
+		
+		FilesM3 = FreeFile()
+		If Escr_Lect Then
+			'Leer Archivo
+			If Len(Dir(Pat_SCSII & "\" & Nom_SCSII, FileAttribute.Normal)) <> 0 Then
+				FileOpen(FilesM3, Pat_SCSII & "\" & Nom_SCSII, OpenMode.Input)
+				Input(FilesM3, xF)
+				FileClose(FilesM3)
+				xF = ConvertLicenseData(xF, IdA, False)
+				If Len(xF) <> IdA Then
+					SetAttr(Pat_SCSII & "\" & Nom_SCSII, FileAttribute.Normal)
+					Kill(Pat_SCSII & "\" & Nom_SCSII)
+					xF = ""
+				End If
+			End If
+		Else
+			'Escribir archivo
+			Dim ED0O As String
+			ED0O = ConvertLicenseData(xF, IdA, True)
+			FileOpen(FilesM3, Pat_SCSII & "\" & Nom_SCSII, OpenMode.Output)
+			WriteLine(FilesM3, ED0O)
+			FileClose(FilesM3)
+		End If
+		
+Error1: 
+		Return xF
+		
+	End Function
+	
+	Private Function ConvertLicenseData(ByVal xF As String, ByRef IdA As Short, ByVal De_C_Od As Boolean) As String
+		
+		Dim ZK8C As String
+		Dim NKK4 As String
+		Dim ReIN9 As Double
+		'De_C_Od: True-Decoding, False: Coding
+		On Error GoTo Error1
+		
+		If De_C_Od Then
+			ZK8C = RandomLetters
+			ReIN9 = Second(TimeOfDay)
+			NKK4 = Replace(xF, "-", "*") & GenerateSeedString(ReIN9)
+			ConvertLicenseData = ScrambleString(True, (NKK4), (ZK8C))
+		Else
+			If Len(xF) <> 2 + IdA + 24 Then
+				ConvertLicenseData = ""
+				Exit Function
+			End If
+			NKK4 = ScrambleString(False, xF)
+			NKK4 = Mid(NKK4, 1, IdA)
+			ConvertLicenseData = Replace(NKK4, "*", "-")
+		End If
+		Exit Function
+		
+Error1: 
+		ConvertLicenseData = ""
+	End Function
+	
+End Module
+End Namespace
