@@ -677,7 +677,7 @@ Public Class CopyController
 
         mProgramID1 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
         mSequence1 = LicenseKeys.ScrambleString(False, g_Sequence, "")
-        returnCode5 = LicenseKeys.ParseMidCode3(pMIDCode, mProgramID1, pSoftwareID, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence1)
+        returnCode5 = LicenseKeys.ParseKey26(pMIDCode, mProgramID1, pSoftwareID, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence1)
 
         M_UnProtectMID3 = returnCode5
 
@@ -705,7 +705,7 @@ Public Class CopyController
         mProgramID3 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
         mSequence3 = LicenseKeys.ScrambleString(False, g_Sequence, "")
 
-        returnCode3 = LicenseKeys.ParseMidCode3(pMIDCode, mProgramID3, SoftwareID3, ExtraCharacter3, LicenseHelper.DefaultPrecision, mSequence3)
+        returnCode3 = LicenseKeys.ParseKey26(pMIDCode, mProgramID3, SoftwareID3, ExtraCharacter3, LicenseHelper.DefaultPrecision, mSequence3)
         If returnCode3 <> 0 Then
             M_GetAct3 = Trim(Str(returnCode3))
             Exit Function
@@ -714,7 +714,7 @@ Public Class CopyController
         ' Version 3 MIDs carry no machine identifier, so the two-letter code depends only on the
         ' MID prefix and the software ID.
         MidCode3 = LicenseKeys.DeriveTwoLetterCode(Microsoft.VisualBasic.Left(pMIDCode, 2) & CStr(SoftwareID3))
-        ActivationCode3 = LicenseKeys.ComposeActivationCode3(mProgramID3, MidCode3, SoftwareID3, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence3)
+        ActivationCode3 = LicenseKeys.ComposeKey27(mProgramID3, MidCode3, SoftwareID3, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence3)
 
         M_GetAct3 = PastDasIntoString(ActivationCode3, "75555", "")
 
@@ -826,7 +826,7 @@ Public Class CopyController
 
         mProgramID = LicenseKeys.ScrambleString(False, g_ProgramID, "")
         mSequence = LicenseKeys.ScrambleString(False, g_Sequence, "")
-        returnCode5 = LicenseKeys.ParseMidCode4(pMIDCode, mProgramID, pSoftwareID, pExtraCharacter, pExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence)
+        returnCode5 = LicenseKeys.ParseFixedWidthKey(pMIDCode, mProgramID, pSoftwareID, pExtraCharacter, pExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence)
 
         M_UnProtectMID4 = returnCode5
         Exit Function
@@ -859,7 +859,7 @@ Public Class CopyController
 
         ' Sequence4 receives the software ID parsed from the MID, the same position that fills
         ' pSoftwareID in M_UnProtectMID4.
-        returnCode3 = LicenseKeys.ParseMidCode4(pMIDCode, mProgramID4, Sequence4, ExtraCharacter4, pMIDExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4)
+        returnCode3 = LicenseKeys.ParseFixedWidthKey(pMIDCode, mProgramID4, Sequence4, ExtraCharacter4, pMIDExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4)
         If returnCode3 <> 0 Then
             Return Trim(Str(returnCode3))
         End If
@@ -925,13 +925,13 @@ Public Class CopyController
         M_GetMacAddress = HardwareInfo.GetMacAddress()
     End Function
     Public Function M_GetMotherBoardSerialNo() As String
-        M_GetMotherBoardSerialNo = HardwareInfo.GetMotherBoardSerialNo()
+        M_GetMotherBoardSerialNo = HardwareInfo.GetBaseBoardSerial()
     End Function
 
     Public Function M_GetHDDDSerialNo(ByRef Ret_IDE_DRIVE_NUMBER As Int16, ByRef Ret_HDDModuleNo As String) As String
         Dim MySecondVer As Boolean = False
         Dim HDDSerialNoCollection1 As ArrayList = Nothing
-        M_GetHDDDSerialNo = HardwareInfo.GetHddSerialNo(MySecondVer, HDDSerialNoCollection1)
+        M_GetHDDDSerialNo = HardwareInfo.GetHddSerial(MySecondVer, HDDSerialNoCollection1)
         Return M_GetHDDDSerialNo
 
     End Function
@@ -943,7 +943,7 @@ Public Class CopyController
     Public Function M_GetHDDLabelNo(ByRef HDD_Drive1 As HDD_Drive) As String
         ' The enum's numeric value is used as the drive letter's character code; for example, 67
         ' gives "C:".
-        Return DriveLabel.GetLabel(Chr(HDD_Drive1) + ":")
+        Return DiskLabel.GetHddLabel(Chr(HDD_Drive1) + ":")
     End Function
 
     Public Function M_GetHDDDSerialNoForSpecificDrive(ByVal Ret_IDE_DRIVE_NUMBER As IDE_DRIVE_NUMBER, ByRef Ret_HDDModuleNo As String) As String
