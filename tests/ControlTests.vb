@@ -73,4 +73,21 @@ Public Class ControlTests
         Assert.Equal(100.0, LicenseHelper.DefaultPrecision)
     End Sub
 
+    ' At design time the product key setters check each value and say what is wrong; in demo
+    ' mode they also refuse any value but the demo one.
+    <Fact>
+    Public Sub DesignTimeSettersSayWhatIsWrong()
+        Dim control As CopyController = LoadedController()
+        control.IsFormLoaded = True
+        For Each wrong As Action In {Sub() control.P_SoftwareID = 27, Sub() control.P_SoftwareID = 2,
+                                     Sub() control.P_ProgramID = "0123", Sub() control.P_ProgramID = "0123456789ABCDEF0123456G",
+                                     Sub() control.P_ProgramID = "FEDCBA9876543210FEDCBA98",
+                                     Sub() control.P_Sequence = "ABC-", Sub() control.P_Sequence = "ABCA", Sub() control.P_Sequence = "ABC",
+                                     Sub() control.P_Sequence = "ZYXWVUTSRQPONMLKJIHGFEDCBA"}
+            Assert.Equal(1, Answering(Of Form)(Sub(message) Return, wrong))
+        Next
+        Assert.Equal(0, Answering(Of Form)(Sub(message) Return, Sub() control.P_ProgramID = "0123456789ABCDEF01234567"))
+        Assert.Equal(0, Answering(Of Form)(Sub(message) Return, Sub() control.P_Sequence = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"))
+    End Sub
+
 End Class

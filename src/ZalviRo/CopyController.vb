@@ -1054,14 +1054,14 @@ Public Class CopyController
                 g_SoftwareID = 1
                 LicenseHelper.DefaultPrecision = 100
 
-                g_ProgramID = "0123456789ABCDEF01234567"
-                g_Sequence = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+                g_ProgramID = LicenseKeys.ScrambleString(True, "0123456789ABCDEF01234567", "")
+                g_Sequence = LicenseKeys.ScrambleString(True, "ABCDEFGHIJKLMNOPQRSTUVWXYZ", "")
 
                 ' These setters run with IsFormLoaded True, because this path is only reached in
                 ' the designer. They therefore apply the demo checks and raise the change events.
                 P_SoftwareID = g_SoftwareID
-                P_ProgramID = g_ProgramID
-                P_Sequence = g_Sequence
+                P_ProgramID = LicenseKeys.ScrambleString(False, g_ProgramID, "")
+                P_Sequence = LicenseKeys.ScrambleString(False, g_Sequence, "")
             End If
 
             If LicenseHelper.DefaultPrecision <> 100 Then
