@@ -38,7 +38,8 @@ Module HardwareInfo
         Dim values As New ArrayList
         Try
             For Each item As ManagementObject In New ManagementObjectSearcher(query).Get()
-                If item(propertyName) IsNot Nothing AndAlso Trim(item(propertyName).ToString()) <> "" Then values.Add(Trim(item(propertyName).ToString()))
+                Dim value As String = Trim(CStr(item(propertyName)))
+                If value <> "" Then values.Add(value)
             Next
         Catch
         End Try
