@@ -48,6 +48,11 @@ Public Class KeyTests
         Assert.Equal(0S, control.M_UnprotectAct3(activation, softwareID, extra, folder))
         Assert.Equal("TSRQPONMLKJIHGFEDCBA", extra)
         Assert.Equal(activation, control.M_GetActCode3FromRCKLIC3_DLL(folder))
+
+        ' Typed without its dashes, the activation is still stored and read back in its dashed form.
+        folder = NewFolder()
+        Assert.Equal(0S, control.M_UnprotectAct3(Replace(activation, "-", ""), softwareID, extra, folder))
+        Assert.Equal(activation, control.M_GetActCode3FromRCKLIC3_DLL(folder))
     End Sub
 
     <Fact>
@@ -67,6 +72,13 @@ Public Class KeyTests
         Assert.Equal(mid, again)
         control.ResetMIDCode4()
         Assert.Equal("", GetSetting("LanvoDor", "APP", "MIDSD4"))
+
+        ' Under a sequence with digits, a MID that starts with digits still gets an activation.
+        SaveSetting("LanvoDor", "APP", "MIDSD4", "AB")
+        control.P_Sequence = "0123456789ABCDEFGHIJKLMNOP"
+        control.P_GetMID4(mid, "HELLO", "5")
+        Assert.StartsWith("01", mid)
+        Assert.Equal(0S, control.M_UnprotectAct4(control.M_GetAct4(mid, 5, "WORLDS", 6), softwareID, extra, 6, folder))
     End Sub
 
     ' Each code of each version, cut short (-1), with a digit (-2) or with a letter changed (-3).
@@ -139,6 +151,9 @@ Public Class KeyTests
         Assert.Equal(-1S, control.P_GetMID4(mid, "ABC", "4"))
         Assert.Equal(-2S, control.P_GetMID4(mid, "AB1", "3"))
         Assert.Equal(-3S, control.P_GetMID4(mid, New String("A"c, 31), "31"))
+        Assert.Equal(-2S, control.P_GetMID2(mid, "A-B"))
+        Assert.Equal(-2S, control.P_GetMID3(mid, "ABCDEFGHIJ-LMNOPQRST"))
+        Assert.Equal(-2S, control.P_GetMID4(mid, "HE-LO", "5"))
 
         control.P_GetMID2(mid)
         Assert.Equal("-4", control.M_GetAct2(mid, "AB"))
@@ -146,9 +161,11 @@ Public Class KeyTests
         control.P_GetMID3(mid, "ABCDEFGHIJKLMNOPQRST")
         Assert.Equal("-4", control.M_GetAct3(mid, "ABC"))
         Assert.Equal("-5", control.M_GetAct3(mid, "ABCDEFGHIJKLMNOPQRS1"))
+        Assert.Equal("-5", control.M_GetAct3(mid, "ABCDEFGHIJ-LMNOPQRST"))
         control.P_GetMID4(mid, "HELLO", "5")
         Assert.Equal("-4", control.M_GetAct4(mid, 5, "ABC", 4))
         Assert.Equal("-5", control.M_GetAct4(mid, 5, "AB1", 3))
+        Assert.Equal("-5", control.M_GetAct4(mid, 5, "WO-LDS", 6))
         Assert.Equal("-6", control.M_GetAct4(mid, 5, New String("A"c, 31), 31))
     End Sub
 

@@ -499,7 +499,7 @@ Public Class CopyController
             Exit Function
         End If
 
-        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Then
+        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Or InStr(pExtraCharacter, "-") > 0 Then
             P_GetMID2 = -2
             Exit Function
         End If
@@ -641,7 +641,7 @@ Public Class CopyController
             Exit Function
         End If
 
-        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Then
+        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Or InStr(pExtraCharacter, "-") > 0 Then
             P_GetMID3 = -2
             Exit Function
         End If
@@ -696,7 +696,7 @@ Public Class CopyController
             Exit Function
         End If
 
-        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Then
+        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Or InStr(pExtraCharacter, "-") > 0 Then
             M_GetAct3 = "-5"
             Exit Function
         End If
@@ -740,7 +740,7 @@ Public Class CopyController
         If retL = 0 Then
             If pIsCreateRCKLIC3_DLLIfSuccess Then
                 If Not (g_ActivationCode3_ForTELTATRA = pActivationCode) Then
-                    LicenseKeys.ReadLicenseFile(False, pActivationCode, pActivationCodeFilePath, 3, Len(pActivationCode))
+                    LicenseKeys.ReadLicenseFile(False, PastDasIntoString(Replace(pActivationCode, "-", ""), "75555", ""), pActivationCodeFilePath, 3, 31)
                 End If
             End If
 
@@ -777,7 +777,7 @@ Public Class CopyController
         End If
 
 
-        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Then
+        If Not LicenseKeys.HasOnlyUpperLetters(pExtraCharacter) Or InStr(pExtraCharacter, "-") > 0 Then
             P_GetMID4 = -2
             Exit Function
         End If
@@ -848,7 +848,7 @@ Public Class CopyController
         End If
 
 
-        If Not LicenseKeys.HasOnlyUpperLetters(pActExtraCharacter) Then
+        If Not LicenseKeys.HasOnlyUpperLetters(pActExtraCharacter) Or InStr(pActExtraCharacter, "-") > 0 Then
             M_GetAct4 = "-5"
             Exit Function
         End If
@@ -864,9 +864,9 @@ Public Class CopyController
             Return Trim(Str(returnCode3))
         End If
 
-        ' The activation is keyed on the first two MID characters reversed. For example, a MID
-        ' starting "QX" gives "XQ".
-        MidCode4 = StrReverse(Mid(pMIDCode, 1, 2))
+        ' The activation is keyed on the first two MID characters, read back through the sequence
+        ' to letters, reversed. For example, under the plain alphabet a MID starting "QX" gives "XQ".
+        MidCode4 = StrReverse(LicenseKeys.SubstituteLetters(False, Mid(pMIDCode, 1, 2), mSequence4))
         UnprotectActCode4 = LicenseKeys.ComposeSegmentKey(mProgramID4, MidCode4, Sequence4, pActExtraCharacter, pActExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4, returnCode5)
         returnCode4 = UnprotectActCode4
         ' Compose errors are mapped to "-6" and "-7" so they are distinguishable from the "-4" and
