@@ -1,4 +1,5 @@
 Imports System.Net.NetworkInformation
+Imports HardwareLicense
 Imports ZalviRo.Main
 
 ' The machine's identifiers, read from the WMI stand-in's file and the real network card, each
@@ -22,7 +23,7 @@ Public Class HardwareTests
                 Return NumToAbc(Convert.ToInt64(card.GetPhysicalAddress().ToString(), 16), 10)
             End If
         Next
-        Return "ABABABABAB"
+        Return LicenseHelper.NotFoundToken
     End Function
 
     <Fact>
@@ -45,10 +46,10 @@ Public Class HardwareTests
     Public Sub MissingValuesGiveNotFound()
         UseStandIn("Win32_LogicalDisk DeviceID=D: VolumeSerialNumber=0000BEEF", "Win32_BaseBoard SerialNumber= ")
         Dim control As New CopyController(), driveNumber As Short, moduleNo As String = ""
-        Assert.Equal("ABABABABAB", control.M_GetMotherBoardSerialNo())
-        Assert.Equal("ABABABABAB", control.M_GetHDDDSerialNo(driveNumber, moduleNo))
-        Assert.Equal("ABABABABAB", control.M_GetProcessorId())
-        Assert.Equal("ABABABABAB", control.M_GetHDDLabelNo(HDD_Drive.C))
+        Assert.Equal(LicenseHelper.NotFoundToken, control.M_GetMotherBoardSerialNo())
+        Assert.Equal(LicenseHelper.NotFoundToken, control.M_GetHDDDSerialNo(driveNumber, moduleNo))
+        Assert.Equal(LicenseHelper.NotFoundToken, control.M_GetProcessorId())
+        Assert.Equal(LicenseHelper.NotFoundToken, control.M_GetHDDLabelNo(HDD_Drive.C))
     End Sub
 
     ' Board first; with no board, the disk; then the processor; then the network card.

@@ -485,7 +485,6 @@ Public Class CopyController
     End Function
 #End Region
     '--------------------------------------------------------------------------
-    '---------------- Part 2---------------------------------------------------
 
 #Region "Verstion 2 Compatibilities"
 
@@ -630,7 +629,6 @@ Public Class CopyController
 
 #End Region
     '--------------------------------------------------------------------------
-    '---------------- Part 3---------------------------------------------------
 #Region "Version 3 compatibility"
 
     Public Function P_GetMID3(ByRef pMIDCode As String, ByVal pExtraCharacter As String) As Int16
@@ -763,7 +761,6 @@ Public Class CopyController
 
 #End Region
     '--------------------------------------------------------------------------
-    '------------- part4
 
 
 #Region "Version 4 Compatibility"
@@ -1121,10 +1118,10 @@ Public Class CopyController
             Else
                 LicenseHelper.MacAddress = LicenseHelper.GetHardwareIdentifier(g_UniqueID, LicenseHelper.HardwareLabel)
             End If
-            ' An identifier of "ABABABABAB" from an explicitly chosen or detected source is
+            ' An identifier of NotFoundToken from an explicitly chosen or detected source is
             ' replaced by an auto-seek read. When both sources are already auto-seek there is
             ' nothing else to try, so the value is kept.
-            If LicenseHelper.MacAddress = "ABABABABAB" And (UniqueIDType <> AUTO_BASEBORD_HDD_PROC_MAC.E_AUTOSEEK Or g_UniqueID <> AUTO_BASEBORD_HDD_PROC_MAC.E_AUTOSEEK) Then
+            If LicenseHelper.MacAddress = LicenseHelper.NotFoundToken And (UniqueIDType <> AUTO_BASEBORD_HDD_PROC_MAC.E_AUTOSEEK Or g_UniqueID <> AUTO_BASEBORD_HDD_PROC_MAC.E_AUTOSEEK) Then
                 LicenseHelper.MacAddress = LicenseHelper.GetHardwareIdentifier(AUTO_BASEBORD_HDD_PROC_MAC.E_AUTOSEEK, LicenseHelper.HardwareLabel)
             End If
         End If
