@@ -696,7 +696,7 @@ Module LicenseKeys
 		
 	End Function
 	
-	Public Function EncodeWithKey(ByRef decod As Boolean, ByVal TestKey As String, ByVal sBH As String, ByVal csD As String, Optional ByRef ff As Double = 0) As String
+	Public Function EncodeWithKey(ByRef encode As Boolean, ByVal TestKey As String, ByVal sBH As String, ByVal csD As String, Optional ByRef ff As Double = 0) As String
 		'Encripta/Decripta TestKey + csD
 		'                   TestKey + sBH = Random Value
 		'sBH + csD:         Key word + SERIAL
@@ -718,18 +718,18 @@ Module LicenseKeys
 			FrcAndFS = GenerateSeedString(ff)
 		End If
 		
-		If Not decod Then
+		If Not encode Then
 			'Decodificación
 			sBH = Left(csD, 2)
 			csD = Mid(csD, 3)
 		End If
 		
-		HardwareLicense.LicenseHelper.DefaultRadix = Val(Asc(Mid(sBH, 1, 1)) * 255 & "") + Asc(Mid(sBH, 2, 1)) + SerialNumberSeed
+		HardwareLicense.LicenseHelper.DefaultRadix = Asc(Mid(sBH, 1, 1)) * 255 + Asc(Mid(sBH, 2, 1)) + SerialNumberSeed
 		
 		'Sólo se puede pasar caracteres de A-Z
 		Call ToLetterCodes(csD, nV)
 		
-		If decod Then
+		If encode Then
 			For LisOnS = 1 To UBound(nV)
 				nV(LisOnS) = nV(LisOnS) + NextRandomValue + KeyCharCode(TestKey, LisOnS) + KeyCharCode(FrcAndFS, LisOnS)
 				Do While nV(LisOnS) > 26
@@ -747,7 +747,7 @@ Module LicenseKeys
 		
 		Call FromLetterCodes(csD, nV)
 		
-		If decod Then
+		If encode Then
 			Rt = sBH & csD
 		Else
 			Rt = csD
@@ -776,27 +776,27 @@ Module LicenseKeys
 		Next 
 	End Sub
 	
-	Public Function ApplyChecksum(ByRef decod As Boolean, ByRef Str_Renamed As String) As Boolean
+	Public Function ApplyChecksum(ByRef encode As Boolean, ByRef text As String) As Boolean
 		'Calcula y Agrega vs Valida CheckSum
 		
 		Dim i As Integer
 		Dim StrON As Boolean = False
 		Dim CheckSumAdd As Double
 		
-		If Not decod AndAlso Len(Str_Renamed) <= 3 Then
+		If Not encode AndAlso Len(text) <= 3 Then
 			'str too short.
 			ApplyChecksum = False
 		Else
 			'CheckSum Addition
-			For i = 1 To Len(Str_Renamed) - IIf(decod, 0, 3)
-				CheckSumAdd = CheckSumAdd + (Asc(Mid(Str_Renamed, i, 1)) - 64) * i
+			For i = 1 To Len(text) - IIf(encode, 0, 3)
+				CheckSumAdd = CheckSumAdd + (Asc(Mid(text, i, 1)) - 64) * i
 			Next 
 			
-			If decod Then
+			If encode Then
 				'Important to have only letters
-				Str_Renamed = Str_Renamed & ZalviRo.Main.NumToAbc(CheckSumAdd, 3)
+				text = text & ZalviRo.Main.NumToAbc(CheckSumAdd, 3)
 			Else
-				If CheckSumAdd = ZalviRo.Main.AbcToNum(Right(Str_Renamed, 3)) Then
+				If CheckSumAdd = ZalviRo.Main.AbcToNum(Right(text, 3)) Then
 					ApplyChecksum = True
 				Else
 					ApplyChecksum = False
@@ -806,15 +806,15 @@ Module LicenseKeys
 		
 	End Function
 	
-	Public Function HasOnlyUpperLetters(ByRef Str_Renamed As String) As Boolean
+	Public Function HasOnlyUpperLetters(ByRef text As String) As Boolean
 		'Valida String
 		'Only letters A..Z and "-"
 		
 		Dim i As Short
 		
-		For i = 1 To Len(Str_Renamed)
-			If Not Mid(Str_Renamed, i, 1) = "-" Then
-				If Not (Asc(Mid(Str_Renamed, i, 1)) >= 65 And Asc(Mid(Str_Renamed, i, 1)) <= 90) Then
+		For i = 1 To Len(text)
+			If Not Mid(text, i, 1) = "-" Then
+				If Not (Asc(Mid(text, i, 1)) >= 65 And Asc(Mid(text, i, 1)) <= 90) Then
 					HasOnlyUpperLetters = False
 					Exit Function
 				End If
@@ -892,13 +892,13 @@ Re_Do:
 		
 	End Function
 	
-	Public Function ComputeWeightedSum(ByVal Str_Renamed As String) As Integer
+	Public Function ComputeWeightedSum(ByVal text As String) As Integer
 		
 		Dim i As Short
 		Dim CkSumCodig As Integer
 		
-		For i = 1 To Len(Str_Renamed)
-			CkSumCodig = CkSumCodig + Asc(Mid(Str_Renamed, i, 1)) * i
+		For i = 1 To Len(text)
+			CkSumCodig = CkSumCodig + Asc(Mid(text, i, 1)) * i
 		Next i
 		
 		ComputeWeightedSum = CkSumCodig
@@ -954,10 +954,10 @@ Re_Do:
 		
 	End Function
 	
-	Public Function SubstituteLetters(ByVal decod As Boolean, ByRef pD As String, ByRef bD As String) As String
+	Public Function SubstituteLetters(ByVal encode As Boolean, ByRef pD As String, ByRef bD As String) As String
 		
 		'Requires:       bD and pD String, only contains A..Z char.
-		'decod:          codifies if true and decodes if false
+		'encode:         codifies if true and decodes if false
 		
 		Dim bMV As String
 		Dim i As Short
@@ -971,7 +971,7 @@ Re_Do:
 		Next 
 		
 		Retu = ""
-		If decod Then
+		If encode Then
 			For i = 1 To Len(pD)
 				Pos = InStr(1, bMV, Mid(pD, i, 1))
 				If Pos > 0 Then
@@ -994,85 +994,85 @@ Re_Do:
 		SubstituteLetters = Retu
 	End Function
 	
-	Public Function ScrambleString(ByVal decod As Boolean, ByVal pD As String, Optional ByRef sBH As String = "") As String
+	Public Function ScrambleString(ByVal encode As Boolean, ByVal pD As String, Optional ByRef sBH As String = "") As String
 		'Encripta/Decripta pD
 		'         pD + sBH = Random Value
-		'sBH:               En decod Key word
+		'sBH:               Key word when encoding
 		'Retorna:           SERIAL
 		
-		Dim u As Short
+		Dim position As Short
 		Dim i As Short
-		Dim Rir As String
+		Dim scrambled As String
 		Dim KeyLetters As String
-		Dim Enc As New Collection
+		Dim positions As New Collection
 		
-		Rir = pD
-		If Rir = "" Then
+		scrambled = pD
+		If scrambled = "" Then
 			ScrambleString = ""
 			Exit Function
 		End If
 		
-		If decod Then
+		If encode Then
 			If sBH = "" Then
 				KeyLetters = RandomLetters
 			Else
 				KeyLetters = sBH
 			End If
 		Else
-			KeyLetters = Left(Rir, 2)
-			Rir = Mid(Rir, 3)
+			KeyLetters = Left(scrambled, 2)
+			scrambled = Mid(scrambled, 3)
 		End If
 		
-		Dim nI As Short = Len(Rir)
-		HardwareLicense.LicenseHelper.DefaultRadix = Val(Asc(Mid(KeyLetters, 1, 1)) * 255 & "") + Asc(Mid(KeyLetters, 2, 1))
+		Dim textLength As Short = Len(scrambled)
+		HardwareLicense.LicenseHelper.DefaultRadix = Asc(Mid(KeyLetters, 1, 1)) * 255 + Asc(Mid(KeyLetters, 2, 1))
 		
 		i = 0
 		Do While 100 >= i
-			u = Int(NextRandomValue)
-			Do While u > nI
-				u = u - nI
+			position = NextRandomValue
+			Do While position > textLength
+				position = position - textLength
 			Loop 
-			If u = 0 Then u = 1
+			If position = 0 Then position = 1
 			i = i + 1
-			Enc.Add(u)
+			positions.Add(position)
 		Loop
 		
 		
-		Dim InI As Short
-		Dim lslP As Short
-		If decod Then
+		Dim firstPosition As Short
+		Dim secondPosition As Short
+		If encode Then
 			For i = 1 To 50
-				InI = Enc.Item(i)
-				lslP = Enc.Item(i + 50)
-				Rir = SwapCharacters(Rir, InI, lslP)
+				firstPosition = positions.Item(i)
+				secondPosition = positions.Item(i + 50)
+				scrambled = SwapCharacters(scrambled, firstPosition, secondPosition)
 			Next i
-			Rir = KeyLetters & Rir
+			scrambled = KeyLetters & scrambled
 		Else
 			For i = 50 To 1 Step -1
-				lslP = Enc.Item(i)
-				InI = Enc.Item(i + 50)
-				Rir = SwapCharacters(Rir, lslP, InI)
+				secondPosition = positions.Item(i)
+				firstPosition = positions.Item(i + 50)
+				scrambled = SwapCharacters(scrambled, secondPosition, firstPosition)
 			Next i
 		End If
 		
-		ScrambleString = Rir
+		ScrambleString = scrambled
 	End Function
 	
-	Public Function SwapCharacters(ByRef llgw As String, ByRef InI As Short, ByRef lslP As Short) As String
+	Public Function SwapCharacters(ByRef text As String, ByRef first As Short, ByRef second As Short) As String
 		'Swap
-		Dim ChI As String
-		Dim Chj As String
-		Dim StrW As String
+		Dim firstChar As String
+		Dim secondChar As String
+		Dim swapped As String
 		
-		If InI = lslP Then
-			SwapCharacters = llgw
+		If first = second Then
+			SwapCharacters = text
 			Exit Function
 		Else
-			ChI = Mid(llgw, InI, 1)
-			Chj = Mid(llgw, lslP, 1)
-			StrW = Left(llgw, InI - 1) & Chj & Mid(llgw, InI + 1)
-			StrW = Left(StrW, lslP - 1) & ChI & Mid(StrW, lslP + 1)
-			SwapCharacters = StrW
+			firstChar = Mid(text, first, 1)
+			secondChar = Mid(text, second, 1)
+			swapped = Left(text, first - 1) & secondChar & Mid(text, first + 1)
+			swapped = Left(swapped, second - 1) & firstChar & Mid(swapped, second + 1)
+			SwapCharacters = swapped
 		End If
 	End Function
 	
