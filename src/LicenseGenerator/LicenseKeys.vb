@@ -1097,77 +1097,77 @@ Re_Do:
 		HardwareLicense.LicenseHelper.AccessAppSetting("S", "MIDSD", Envi_Num_Rnd_Gen)
 	End Sub
 	
-	Public Function ReadLicenseFile1(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String) As String
-		'Input: Escr_Lect as boolean (True-Read, False-Write)
+	Public Function AccessLicenseFile1(ByVal isRead As Boolean, ByVal key As String, ByVal folder As String) As String
+		'Input: isRead as boolean (True-Read, False-Write)
 		'           'True: Read=Lecture, False: Write=Ecriture
-		'       xF as string (String que contiene la KEY(X) del archivo)
-		'       Path_Renamed as string (Ruta donde el archivo se encuentra)
+		'       key as string (String que contiene la KEY(X) del archivo)
+		'       folder as string (Ruta donde el archivo se encuentra)
 		'Function:  Escribir y leer un archivo codificado con SERIAL.SERIAL
 		'           Hasta 2 licencias.
 		
 		On Error GoTo Error1
 		
-		Dim FilesM3 As Short
-		Dim Pat_SCSII As String
+		Dim fileNumber As Short
+		Dim folderPath As String
 		
-		If Right(Path_Renamed, 1) = "\" Then
-			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		If Right(folder, 1) = "\" Then
+			folderPath = Left(folder, Len(folder) - 1)
 		Else
-			Pat_SCSII = Path_Renamed
+			folderPath = folder
 		End If
 		
-		FilesM3 = FreeFile()
-		If Escr_Lect Then
+		fileNumber = FreeFile()
+		If isRead Then
 			'Leer Archivo
-			If Len(Dir(Pat_SCSII & "\RCKLIC1.DLL", FileAttribute.Normal)) <> 0 Then
-				FileOpen(FilesM3, Pat_SCSII & "\RCKLIC1.DLL", OpenMode.Input)
-				Input(FilesM3, xF)
-				FileClose(FilesM3)
-				xF = ConvertLicenseData1(xF, False)
-				If Len(xF) <> 19 Then
-					Call SetAttr(Pat_SCSII & "\RCKLIC1.DLL", FileAttribute.Normal)
-					Call Kill(Pat_SCSII & "\RCKLIC1.DLL")
-					xF = ""
+			If Len(Dir(folderPath & "\RCKLIC1.DLL", FileAttribute.Normal)) <> 0 Then
+				FileOpen(fileNumber, folderPath & "\RCKLIC1.DLL", OpenMode.Input)
+				Input(fileNumber, key)
+				FileClose(fileNumber)
+				key = ConvertLicenseData1(key, False)
+				If Len(key) <> 19 Then
+					Call SetAttr(folderPath & "\RCKLIC1.DLL", FileAttribute.Normal)
+					Call Kill(folderPath & "\RCKLIC1.DLL")
+					key = ""
 				End If
 			End If
 		Else
 			'Escribir archivo
-			Dim ED0O As String
-			ED0O = ConvertLicenseData1(xF, True)
-			FileOpen(FilesM3, Pat_SCSII & "\RCKLIC1.DLL", OpenMode.Output)
-			WriteLine(FilesM3, ED0O)
-			FileClose(FilesM3)
+			Dim encoded As String
+			encoded = ConvertLicenseData1(key, True)
+			FileOpen(fileNumber, folderPath & "\RCKLIC1.DLL", OpenMode.Output)
+			WriteLine(fileNumber, encoded)
+			FileClose(fileNumber)
 		End If
 		
 Error1: 
-		Return xF
+		Return key
 		
 	End Function
 	
-	Public Function ConvertLicenseData1(ByVal xF As String, ByVal De_C_Od As Boolean) As String
+	Public Function ConvertLicenseData1(ByVal key As String, ByVal encode As Boolean) As String
 		'Input: Key as string (String que contiene la KEY(X) del archivo)
-		'       De_C_Od as boolean (True-Decoding, False-Coding)
-		'           'True: Decoding, False: Coding
+		'       encode as boolean (True-Coding, False-Decoding)
+		'           'True: Coding, False: Decoding
 		
 		On Error GoTo Error1
 		
-		Dim ZK8C As String
-		Dim NKK4 As String
-		Dim ReIN9 As Double
+		Dim keyLetters As String
+		Dim record As String
+		Dim seconds As Double
 		
-		If De_C_Od Then
-			ZK8C = RandomLetters
-			ReIN9 = Second(TimeOfDay)
-			NKK4 = Replace(xF, "-", "") & GenerateSeedString(ReIN9)
-			ConvertLicenseData1 = ScrambleString(True, (NKK4), (ZK8C))
+		If encode Then
+			keyLetters = RandomLetters
+			seconds = Second(TimeOfDay)
+			record = Replace(key, "-", "") & GenerateSeedString(seconds)
+			ConvertLicenseData1 = ScrambleString(True, record, keyLetters)
 		Else
-			If Len(xF) <> 42 Then
+			If Len(key) <> 42 Then
 				ConvertLicenseData1 = ""
 				Exit Function
 			End If
-			NKK4 = ScrambleString(False, xF)
-			NKK4 = Mid(NKK4, 1, 16)
-			ConvertLicenseData1 = ZalviRo.Main.PastDasIntoString(NKK4, "4444", "-")
+			record = ScrambleString(False, key)
+			record = Mid(record, 1, 16)
+			ConvertLicenseData1 = ZalviRo.Main.PastDasIntoString(record, "4444", "-")
 		End If
 		Exit Function
 		
@@ -1175,77 +1175,77 @@ Error1:
 		ConvertLicenseData1 = ""
 	End Function
 	
-	Public Function ReadLicenseFile2(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String) As String
-		'Input: Escr_Lect as boolean (True-Read, False-Write)
+	Public Function AccessLicenseFile2(ByVal isRead As Boolean, ByVal key As String, ByVal folder As String) As String
+		'Input: isRead as boolean (True-Read, False-Write)
 		'           'True: Read=Lecture, False: Write=Ecriture
-		'       xF as string (String que contiene la KEY(X) del archivo)
-		'       Path_Renamed as string (Ruta donde el archivo se encuentra)
+		'       key as string (String que contiene la KEY(X) del archivo)
+		'       folder as string (Ruta donde el archivo se encuentra)
 		'Function:  Escribir y leer un archivo codificado con SERIAL.SERIAL
 		'           Hasta 2 licencias.
 		
 		On Error GoTo Error1
 		
-		Dim FilesM3 As Short
-		Dim Pat_SCSII As String
+		Dim fileNumber As Short
+		Dim folderPath As String
 		
-		If Right(Path_Renamed, 1) = "\" Then
-			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		If Right(folder, 1) = "\" Then
+			folderPath = Left(folder, Len(folder) - 1)
 		Else
-			Pat_SCSII = Path_Renamed
+			folderPath = folder
 		End If
 		
-		FilesM3 = FreeFile()
-		If Escr_Lect Then
+		fileNumber = FreeFile()
+		If isRead Then
 			'Leer Archivo
-			If Len(Dir(Pat_SCSII & "\RCKLIC2.DLL", FileAttribute.Normal)) <> 0 Then
-				FileOpen(FilesM3, Pat_SCSII & "\RCKLIC2.DLL", OpenMode.Input)
-				Input(FilesM3, xF)
-				FileClose(FilesM3)
-				xF = ConvertLicenseData2(xF, False)
-				If Len(xF) <> 22 Then
-					Call SetAttr(Pat_SCSII & "\RCKLIC2.DLL", FileAttribute.Normal)
-					Call Kill(Pat_SCSII & "\RCKLIC2.DLL")
-					xF = ""
+			If Len(Dir(folderPath & "\RCKLIC2.DLL", FileAttribute.Normal)) <> 0 Then
+				FileOpen(fileNumber, folderPath & "\RCKLIC2.DLL", OpenMode.Input)
+				Input(fileNumber, key)
+				FileClose(fileNumber)
+				key = ConvertLicenseData2(key, False)
+				If Len(key) <> 22 Then
+					Call SetAttr(folderPath & "\RCKLIC2.DLL", FileAttribute.Normal)
+					Call Kill(folderPath & "\RCKLIC2.DLL")
+					key = ""
 				End If
 			End If
 		Else
 			'Escribir archivo
-			Dim ED0O As String
-			ED0O = ConvertLicenseData2(xF, True)
-			FileOpen(FilesM3, Pat_SCSII & "\RCKLIC2.DLL", OpenMode.Output)
-			WriteLine(FilesM3, ED0O)
-			FileClose(FilesM3)
+			Dim encoded As String
+			encoded = ConvertLicenseData2(key, True)
+			FileOpen(fileNumber, folderPath & "\RCKLIC2.DLL", OpenMode.Output)
+			WriteLine(fileNumber, encoded)
+			FileClose(fileNumber)
 		End If
 		
 Error1: 
-		Return xF
+		Return key
 		
 	End Function
 	
-	Public Function ConvertLicenseData2(ByVal xF As String, ByVal De_C_Od As Boolean) As String
+	Public Function ConvertLicenseData2(ByVal key As String, ByVal encode As Boolean) As String
 		'Input: Key as string (String que contiene la KEY(X) del archivo)
-		'       De_C_Od as boolean (True-Decoding, False-Coding)
-		'           'True: Decoding, False: Coding
+		'       encode as boolean (True-Coding, False-Decoding)
+		'           'True: Coding, False: Decoding
 		
 		On Error GoTo Error1
 		
-		Dim ZK8C As String
-		Dim NKK4 As String
-		Dim ReIN9 As Double
+		Dim keyLetters As String
+		Dim record As String
+		Dim seconds As Double
 		
-		If De_C_Od Then
-			ZK8C = RandomLetters
-			ReIN9 = Second(TimeOfDay)
-			NKK4 = Replace(xF, "-", "") & GenerateSeedString(ReIN9)
-			ConvertLicenseData2 = ScrambleString(True, (NKK4), (ZK8C))
+		If encode Then
+			keyLetters = RandomLetters
+			seconds = Second(TimeOfDay)
+			record = Replace(key, "-", "") & GenerateSeedString(seconds)
+			ConvertLicenseData2 = ScrambleString(True, record, keyLetters)
 		Else
-			If Len(xF) <> 45 Then
+			If Len(key) <> 45 Then
 				ConvertLicenseData2 = ""
 				Exit Function
 			End If
-			NKK4 = ScrambleString(False, xF)
-			NKK4 = Mid(NKK4, 1, 19)
-			ConvertLicenseData2 = ZalviRo.Main.PastDasIntoString(NKK4, "4555", "-")
+			record = ScrambleString(False, key)
+			record = Mid(record, 1, 19)
+			ConvertLicenseData2 = ZalviRo.Main.PastDasIntoString(record, "4555", "-")
 		End If
 		Exit Function
 		
@@ -1253,74 +1253,74 @@ Error1:
 		ConvertLicenseData2 = ""
 	End Function
 	
-	Public Function ReadLicenseFile(ByVal Escr_Lect As Boolean, ByVal xF As String, ByVal Path_Renamed As String, ByRef IdF As Short, ByRef IdA As Short) As String
+	Public Function AccessLicenseFile(ByVal isRead As Boolean, ByVal key As String, ByVal folder As String, ByRef version As Short, ByRef width As Short) As String
 		'Input: 
-		'   Escr_Lect as boolean (True-Read, False-Write)
+		'   isRead as boolean (True-Read, False-Write)
 		'   'True: Read=Lecture, False: Write=Ecriture
-		'   xF as string (String que contiene la KEY(X) del archivo)
-		'   Path_Renamed as string (Ruta donde el archivo se encuentra)
-		'   IdF,IdA As short (Para el FileNumber y su PADDING)
+		'   key as string (String que contiene la KEY(X) del archivo)
+		'   folder as string (Ruta donde el archivo se encuentra)
+		'   version,width As short (Para el FileNumber y su PADDING)
 		
-		Dim Pat_SCSII As String
-		Dim FilesM3 As Short
-		Dim Nom_SCSII As String = "RCKLIC" & Trim(Str(IdF)) & ".DLL"
+		Dim folderPath As String
+		Dim fileNumber As Short
+		Dim fileName As String = "RCKLIC" & Trim(Str(version)) & ".DLL"
 		On Error GoTo Error1
 		
-		If Right(Path_Renamed, 1) = "\" Then
-			Pat_SCSII = Left(Path_Renamed, Len(Path_Renamed) - 1)
+		If Right(folder, 1) = "\" Then
+			folderPath = Left(folder, Len(folder) - 1)
 		Else
-			Pat_SCSII = Path_Renamed
+			folderPath = folder
 		End If
 		
-		FilesM3 = FreeFile()
-		If Escr_Lect Then
+		fileNumber = FreeFile()
+		If isRead Then
 			'Leer Archivo
-			If Len(Dir(Pat_SCSII & "\" & Nom_SCSII, FileAttribute.Normal)) <> 0 Then
-				FileOpen(FilesM3, Pat_SCSII & "\" & Nom_SCSII, OpenMode.Input)
-				Input(FilesM3, xF)
-				FileClose(FilesM3)
-				xF = ConvertLicenseData(xF, IdA, False)
-				If Len(xF) <> IdA Then
-					SetAttr(Pat_SCSII & "\" & Nom_SCSII, FileAttribute.Normal)
-					Kill(Pat_SCSII & "\" & Nom_SCSII)
-					xF = ""
+			If Len(Dir(folderPath & "\" & fileName, FileAttribute.Normal)) <> 0 Then
+				FileOpen(fileNumber, folderPath & "\" & fileName, OpenMode.Input)
+				Input(fileNumber, key)
+				FileClose(fileNumber)
+				key = ConvertLicenseData(key, width, False)
+				If Len(key) <> width Then
+					SetAttr(folderPath & "\" & fileName, FileAttribute.Normal)
+					Kill(folderPath & "\" & fileName)
+					key = ""
 				End If
 			End If
 		Else
 			'Escribir archivo
-			Dim ED0O As String
-			ED0O = ConvertLicenseData(xF, IdA, True)
-			FileOpen(FilesM3, Pat_SCSII & "\" & Nom_SCSII, OpenMode.Output)
-			WriteLine(FilesM3, ED0O)
-			FileClose(FilesM3)
+			Dim encoded As String
+			encoded = ConvertLicenseData(key, width, True)
+			FileOpen(fileNumber, folderPath & "\" & fileName, OpenMode.Output)
+			WriteLine(fileNumber, encoded)
+			FileClose(fileNumber)
 		End If
 		
 Error1: 
-		Return xF
+		Return key
 		
 	End Function
 	
-	Private Function ConvertLicenseData(ByVal xF As String, ByRef IdA As Short, ByVal De_C_Od As Boolean) As String
+	Private Function ConvertLicenseData(ByVal key As String, ByRef width As Short, ByVal encode As Boolean) As String
 		
-		Dim ZK8C As String
-		Dim NKK4 As String
-		Dim ReIN9 As Double
-		'De_C_Od: True-Decoding, False: Coding
+		Dim keyLetters As String
+		Dim record As String
+		Dim seconds As Double
+		'encode: True-Coding, False: Decoding
 		On Error GoTo Error1
 		
-		If De_C_Od Then
-			ZK8C = RandomLetters
-			ReIN9 = Second(TimeOfDay)
-			NKK4 = Replace(xF, "-", "*") & GenerateSeedString(ReIN9)
-			ConvertLicenseData = ScrambleString(True, (NKK4), (ZK8C))
+		If encode Then
+			keyLetters = RandomLetters
+			seconds = Second(TimeOfDay)
+			record = Replace(key, "-", "*") & GenerateSeedString(seconds)
+			ConvertLicenseData = ScrambleString(True, record, keyLetters)
 		Else
-			If Len(xF) <> 2 + IdA + 24 Then
+			If Len(key) <> 2 + width + 24 Then
 				ConvertLicenseData = ""
 				Exit Function
 			End If
-			NKK4 = ScrambleString(False, xF)
-			NKK4 = Mid(NKK4, 1, IdA)
-			ConvertLicenseData = Replace(NKK4, "*", "-")
+			record = ScrambleString(False, key)
+			record = Mid(record, 1, width)
+			ConvertLicenseData = Replace(record, "*", "-")
 		End If
 		Exit Function
 		

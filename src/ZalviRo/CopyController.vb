@@ -459,7 +459,7 @@ Public Class CopyController
                 ' M_GetActCode1FromRCKLIC1_DLL, so re-entering the stored code does not rewrite
                 ' it.
                 If Not (g_ActivationCode1_ForTELTATRA = pActivationCode1) Then
-                    LicenseKeys.ReadLicenseFile1(False, pActivationCode1, pActivationCodeFilePath)
+                    LicenseKeys.AccessLicenseFile1(False, pActivationCode1, pActivationCodeFilePath)
                 End If
             End If
 
@@ -480,7 +480,7 @@ Public Class CopyController
     End Function
 
     Public Function M_GetActCode1FromRCKLIC1_DLL(ByVal ActivationCodeFilePath As String) As String
-        g_ActivationCode1_ForTELTATRA = LicenseKeys.ReadLicenseFile1(True, "", ActivationCodeFilePath)
+        g_ActivationCode1_ForTELTATRA = LicenseKeys.AccessLicenseFile1(True, "", ActivationCodeFilePath)
         M_GetActCode1FromRCKLIC1_DLL = g_ActivationCode1_ForTELTATRA
     End Function
 #End Region
@@ -604,7 +604,7 @@ Public Class CopyController
         If retL = 0 Then
             If pIsCreateRCKLIC2_DLLIfSuccess Then
                 If Not (g_ActivationCode2_ForTELTATRA = pActivationCode2) Then
-                    LicenseKeys.ReadLicenseFile2(False, pActivationCode2, pActivationCodeFilePath)
+                    LicenseKeys.AccessLicenseFile2(False, pActivationCode2, pActivationCodeFilePath)
                 End If
             End If
 
@@ -622,7 +622,7 @@ Public Class CopyController
     End Function
 
     Public Function M_GetActCode2FromRCKLIC2_DLL(ByVal ActivationCodeFilePath As String) As String
-        g_ActivationCode2_ForTELTATRA = LicenseKeys.ReadLicenseFile2(True, "", ActivationCodeFilePath)
+        g_ActivationCode2_ForTELTATRA = LicenseKeys.AccessLicenseFile2(True, "", ActivationCodeFilePath)
         M_GetActCode2FromRCKLIC2_DLL = g_ActivationCode2_ForTELTATRA
     End Function
 
@@ -738,7 +738,7 @@ Public Class CopyController
         If retL = 0 Then
             If pIsCreateRCKLIC3_DLLIfSuccess Then
                 If Not (g_ActivationCode3_ForTELTATRA = pActivationCode) Then
-                    LicenseKeys.ReadLicenseFile(False, PastDasIntoString(Replace(pActivationCode, "-", ""), "75555", ""), pActivationCodeFilePath, 3, 31)
+                    LicenseKeys.AccessLicenseFile(False, PastDasIntoString(Replace(pActivationCode, "-", ""), "75555", ""), pActivationCodeFilePath, 3, 31)
                 End If
             End If
 
@@ -755,7 +755,7 @@ Public Class CopyController
 
     Public Function M_GetActCode3FromRCKLIC3_DLL(ByVal ActivationCodeFilePath As String) As String
         ' This format is read back with a fixed width of 31.
-        g_ActivationCode3_ForTELTATRA = LicenseKeys.ReadLicenseFile(True, "", ActivationCodeFilePath, 3, 31)
+        g_ActivationCode3_ForTELTATRA = LicenseKeys.AccessLicenseFile(True, "", ActivationCodeFilePath, 3, 31)
         M_GetActCode3FromRCKLIC3_DLL = g_ActivationCode3_ForTELTATRA
     End Function
 
@@ -895,7 +895,7 @@ Public Class CopyController
                 If Not (g_ActivationCode4_ForTELTATRA = pActivationCode) Then
                     ' The license file stores the code with dashes removed, and the stripped
                     ' length is passed as the record width.
-                    LicenseKeys.ReadLicenseFile(False, Replace(pActivationCode, "-", ""), pActivationCodeFilePath, 4, Len(Replace(pActivationCode, "-", "")))
+                    LicenseKeys.AccessLicenseFile(False, Replace(pActivationCode, "-", ""), pActivationCodeFilePath, 4, Len(Replace(pActivationCode, "-", "")))
                 End If
             End If
 
@@ -909,7 +909,7 @@ Public Class CopyController
     End Function
 
     Public Function M_GetActCode4FromRCKLIC4_DLL(ByVal ActivationCodeFilePath As String, ByVal ActivationCodeWidth As Int32) As String
-        g_ActivationCode4_ForTELTATRA = LicenseKeys.ReadLicenseFile(True, "", ActivationCodeFilePath, 4, ActivationCodeWidth)
+        g_ActivationCode4_ForTELTATRA = LicenseKeys.AccessLicenseFile(True, "", ActivationCodeFilePath, 4, ActivationCodeWidth)
         M_GetActCode4FromRCKLIC4_DLL = g_ActivationCode4_ForTELTATRA
     End Function
 
