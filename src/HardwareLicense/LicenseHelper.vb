@@ -12,7 +12,7 @@ Module LicenseHelper
     Public HardwareLabel As BASEBORD_HDD_PROC_MAC_LABEL = BASEBORD_HDD_PROC_MAC_LABEL.E_NONE
     Public SerialNumber As String
     Public DefaultRadix As Double
-    Public RawHardwareCode As String
+    Public MessageCaption As String
     Public LastErrorMessage As String = ""
     Public LastWarningMessage As String = ""
     Public DefaultPrecision As Double = 100

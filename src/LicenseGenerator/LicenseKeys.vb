@@ -689,7 +689,7 @@ Module LicenseKeys
 		HardwareLicense.LicenseHelper.DefaultRadix = Val(Replace(Str(WC), ".", ""))
 		
 		If InStr(1, Str(WC), "E") <> 0 Then
-			MsgBox("Random sequence Error (1)", MsgBoxStyle.Critical, HardwareLicense.LicenseHelper.RawHardwareCode)
+			MsgBox("Random sequence Error (1)", MsgBoxStyle.Critical, HardwareLicense.LicenseHelper.MessageCaption)
 		End If
 		
 		NextRandomValue = Val(Right(Trim(Str(WC)), 2))

@@ -44,7 +44,7 @@ Public Class CopyController
     Public Sub New()
         MyBase.New()
         '------------------------------------------------------------------
-        LicenseHelper.RawHardwareCode = g_CaptionString
+        LicenseHelper.MessageCaption = g_CaptionString
         ' Seeds the VB random generator from the clock. DefaultRadix set here is later overwritten
         ' in Initialization.
         Randomize(Timer * 100)
@@ -217,14 +217,14 @@ Public Class CopyController
                 LicenseHelper.AccessAppSetting("S", "MIDSD", pMIDSD)
             End If
 
-            Dim g_Sequence_Orignal3 As String
-            Dim g_ProgramID_Orignal3 As String
+            Dim mSequence1 As String
+            Dim mProgramID1 As String
             Dim GetMid21 As String
 
-            g_ProgramID_Orignal3 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
-            g_Sequence_Orignal3 = LicenseKeys.ScrambleString(False, g_Sequence, "")
+            mProgramID1 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
+            mSequence1 = LicenseKeys.ScrambleString(False, g_Sequence, "")
 
-            GetMid21 = LicenseKeys.ComposeLicenseKey(g_ProgramID_Orignal3, pMIDSD, LicenseHelper.MacAddress, LicenseHelper.HardwareLabel, g_SoftwareID, LicenseHelper.DefaultPrecision, g_Sequence_Orignal3)
+            GetMid21 = LicenseKeys.ComposeLicenseKey(mProgramID1, pMIDSD, LicenseHelper.MacAddress, LicenseHelper.HardwareLabel, g_SoftwareID, LicenseHelper.DefaultPrecision, mSequence1)
 
             Return PastDasIntoString(GetMid21, "5444", "")
 
@@ -252,11 +252,11 @@ Public Class CopyController
             ' The length is checked before the characters, so a short non-hex value reports the
             ' length error. A valid value is 24 characters from 0 to 9 and A to F.
             If Len(Value) <> 24 Then
-                MsgBox("ProgramID Must have 24 Character (All Character of ProgramID Must be 0 To 9 OR A To F)", MsgBoxStyle.Exclamation, LicenseHelper.RawHardwareCode)
+                MsgBox("ProgramID Must have 24 Character (All Character of ProgramID Must be 0 To 9 OR A To F)", MsgBoxStyle.Exclamation, LicenseHelper.MessageCaption)
                 Exit Property
             End If
             If Not LicenseHelper.IsHexString(Value) Then
-                MsgBox("Invalid ProgramID !,All Character of ProgramID Must be 0 To 9 OR A To F", MsgBoxStyle.Exclamation, LicenseHelper.RawHardwareCode)
+                MsgBox("Invalid ProgramID !,All Character of ProgramID Must be 0 To 9 OR A To F", MsgBoxStyle.Exclamation, LicenseHelper.MessageCaption)
                 Exit Property
             End If
 
@@ -411,22 +411,22 @@ Public Class CopyController
     Public Function M_GetAct1(ByVal pMIDCode1 As String) As String
 
         Dim retS As String, retL As Int16
-        Dim mActivationCodeS18 As String, mActCodeS As String
-        Dim UniqueID3 As String = "", UniqueID_Type As BASEBORD_HDD_PROC_MAC_LABEL, pSoftwareID As Int16
-        Dim mProgramID3 As String, mSequence3 As String
+        Dim MidCode1 As String, ActivationCode1 As String
+        Dim UniqueID1 As String = "", UniqueID_Type As BASEBORD_HDD_PROC_MAC_LABEL, SoftwareID1 As Int16
+        Dim mProgramID1 As String, mSequence1 As String
 
-        mProgramID3 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
-        mSequence3 = LicenseKeys.ScrambleString(False, g_Sequence, "")
+        mProgramID1 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
+        mSequence1 = LicenseKeys.ScrambleString(False, g_Sequence, "")
 
-        retL = LicenseKeys.ParseLicenseKey17(pMIDCode1, mProgramID3, UniqueID3, UniqueID_Type, pSoftwareID, LicenseHelper.DefaultPrecision, mSequence3)
+        retL = LicenseKeys.ParseLicenseKey17(pMIDCode1, mProgramID1, UniqueID1, UniqueID_Type, SoftwareID1, LicenseHelper.DefaultPrecision, mSequence1)
         If retL <> 0 Then
             ' On a decode failure, the numeric error code is returned as text. For example, -3
             ' becomes "-3", and callers must tell it apart from a real code.
             retS = Trim(Str(retL))
         Else
-            mActivationCodeS18 = LicenseKeys.DeriveTwoLetterCode(Microsoft.VisualBasic.Left(pMIDCode1, 2) & UniqueID3 & CStr(pSoftwareID))
-            mActCodeS = LicenseKeys.ComposeShortKey(mProgramID3, mActivationCodeS18, UniqueID3, pSoftwareID, LicenseHelper.DefaultPrecision, mSequence3)
-            retS = PastDasIntoString(mActCodeS, "4444", "")
+            MidCode1 = LicenseKeys.DeriveTwoLetterCode(Microsoft.VisualBasic.Left(pMIDCode1, 2) & UniqueID1 & CStr(SoftwareID1))
+            ActivationCode1 = LicenseKeys.ComposeShortKey(mProgramID1, MidCode1, UniqueID1, SoftwareID1, LicenseHelper.DefaultPrecision, mSequence1)
+            retS = PastDasIntoString(ActivationCode1, "4444", "")
         End If
 
         Return retS
@@ -545,7 +545,7 @@ Public Class CopyController
 
     Public Function M_GetAct2(ByVal pMIDCode2 As String, Optional ByVal pExtraCharacter As String = "AAA") As String
 
-        Dim ActivationCode2 As String, returnCode2 As Int16, returnCode3 As String, mProgramID2 As String
+        Dim ActivationCode2 As String, returnCode2 As Int16, mProgramID2 As String
         Dim mSequence2 As String, MidCode2 As String
         Dim SoftwareID2 As Int16
         Dim UniqueID2 As String = ""
@@ -578,8 +578,7 @@ Public Class CopyController
         MidCode2 = LicenseKeys.DeriveTwoLetterCode(Microsoft.VisualBasic.Left(pMIDCode2, 2) & UniqueID2 & CStr(SoftwareID2))
         ActivationCode2 = LicenseKeys.ComposeKeyWithSuffix(mProgramID2, MidCode2, UniqueID2, SoftwareID2, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence2)
 
-        returnCode3 = PastDasIntoString(ActivationCode2, "4555", "")
-        M_GetAct2 = returnCode3
+        M_GetAct2 = PastDasIntoString(ActivationCode2, "4555", "")
         Exit Function
 
     End Function
@@ -749,7 +748,7 @@ Public Class CopyController
                 retL = -4 'InValid Activation
             End If
         End If
-        M_UnprotectAct3 = CStr(Trim(Str(retL)))
+        M_UnprotectAct3 = retL
 
     End Function
 
@@ -833,9 +832,9 @@ Public Class CopyController
     Public Function M_GetAct4(ByVal pMIDCode As String, ByVal pMIDExtraCharacterWidth As Int32, _
                        ByVal pActExtraCharacter As String, ByVal pActExtraCharacterWidth As Int32) As String
 
-        Dim UnprotectActCode4 As String, returnCode3 As Int16, returnCode4 As String, returnCode5 As Int32
+        Dim returnCode3 As Int16, returnCode4 As String, returnCode5 As Int32
         Dim mProgramID4 As String, MidCode4 As String
-        Dim Sequence4 As Int16
+        Dim SoftwareID4 As Int16
         Dim mSequence4 As String
         Dim ExtraCharacter4 As String
 
@@ -854,9 +853,7 @@ Public Class CopyController
         mProgramID4 = LicenseKeys.ScrambleString(False, g_ProgramID, "")
         mSequence4 = LicenseKeys.ScrambleString(False, g_Sequence, "")
 
-        ' Sequence4 receives the software ID parsed from the MID, the same position that fills
-        ' pSoftwareID in M_UnProtectMID4.
-        returnCode3 = LicenseKeys.ParseFixedWidthKey(pMIDCode, mProgramID4, Sequence4, ExtraCharacter4, pMIDExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4)
+        returnCode3 = LicenseKeys.ParseFixedWidthKey(pMIDCode, mProgramID4, SoftwareID4, ExtraCharacter4, pMIDExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4)
         If returnCode3 <> 0 Then
             Return Trim(Str(returnCode3))
         End If
@@ -864,8 +861,7 @@ Public Class CopyController
         ' The activation is keyed on the first two MID characters, read back through the sequence
         ' to letters, reversed. For example, under the plain alphabet a MID starting "QX" gives "XQ".
         MidCode4 = StrReverse(LicenseKeys.SubstituteLetters(False, Mid(pMIDCode, 1, 2), mSequence4))
-        UnprotectActCode4 = LicenseKeys.ComposeSegmentKey(mProgramID4, MidCode4, Sequence4, pActExtraCharacter, pActExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4, returnCode5)
-        returnCode4 = UnprotectActCode4
+        returnCode4 = LicenseKeys.ComposeSegmentKey(mProgramID4, MidCode4, SoftwareID4, pActExtraCharacter, pActExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence4, returnCode5)
         ' Compose errors are mapped to "-6" and "-7" so they are distinguishable from the "-4" and
         ' "-5" input errors above.
         If returnCode5 <> 0 Then
