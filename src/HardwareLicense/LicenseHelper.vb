@@ -197,7 +197,7 @@ Module LicenseHelper
 
 #Region "12 basamağa kadar olan değerlerin bir birinden farklılının tespitini yapacak fonksiyon"
 
-    Public Function ConvertHexToAbc(ByVal hexText As String, Optional ByRef Lt As Double = 12) As String
+    Public Function ConvertHexToAbc(ByVal hexText As String, Optional ByRef width As Double = 12) As String
         Dim deger02 As Double
 
         ' The value passes through a Double. Twelve hex digits stay below 2^53, so the conversion
@@ -205,33 +205,32 @@ Module LicenseHelper
         deger02 = HexToNum(hexText)
 
 
-        ConvertHexToAbc = NumToAbc(deger02, Lt)
+        ConvertHexToAbc = NumToAbc(deger02, width)
 
     End Function
 
-    Public Function ConvertAbcToHex(ByRef abcText As String, Optional ByRef Lt As Double = 12) As String
+    Public Function ConvertAbcToHex(ByRef abcText As String, Optional ByRef width As Double = 12) As String
         Dim deger02 As Decimal
 
         deger02 = AbcToNum(abcText)
 
 
-        ' Lt doubles as the output width, so the result is zero-padded or cut to its rightmost Lt
-        ' digits.
-        ConvertAbcToHex = DecimalToHex(deger02, Lt)
+        ' The result is zero-padded or cut to its rightmost width digits.
+        ConvertAbcToHex = DecimalToHex(deger02, width)
 
     End Function
 
     Public Function DecimalToHex(ByVal value As Decimal, Optional ByVal width As Integer = 0) As String
         Dim deger02 As Integer
         Dim katSayi As Decimal
-        Dim ByteV As String
+        Dim hexDigits As String
         Dim digitValue As Decimal
         Dim hexText As String
 
         hexText = ""
         ' There is no "0" in the table. A digit d from 1 to 15 is its d-th character, and zeros
         ' are written separately below.
-        ByteV = "123456789ABCDEF"
+        hexDigits = "123456789ABCDEF"
         ' This handles at most 12 digits, so value must be below 16^12 for every digit to stay
         ' within 1 to F.
         deger02 = 12
@@ -241,7 +240,7 @@ Module LicenseHelper
             If value >= katSayi Then
                 digitValue = Int(value / katSayi)
                 value = value - (katSayi * digitValue)
-                hexText = hexText & Mid(ByteV, CInt(digitValue), 1)
+                hexText = hexText & Mid(hexDigits, CInt(digitValue), 1)
             Else
                 ' Leading zeros are skipped and inner zeros kept. A value of 0 gives "" when width
                 ' is 0.
@@ -263,28 +262,28 @@ Module LicenseHelper
 
 
     Public Function HexToNum(ByRef hexText As String) As Double
-        Dim leN() As Double
-        Dim ExtArr, deger1 As Double
+        Dim powers() As Double
+        Dim digitValue, total As Double
         Dim deger02 As Short
         Dim katSayi As Double
 
-        Dim ByteV As String
-        Dim FucTmp As String
+        Dim hexDigits As String
+        Dim paddedHex As String
 
 
-        ReDim leN(12)
-        ByteV = "123456789ABCDEF"
+        ReDim powers(12)
+        hexDigits = "123456789ABCDEF"
 
 
         ' The input is left-padded to 12 digits. A longer input keeps only its rightmost 12.
-        FucTmp = Right(New String("0"c, 12) & hexText, 12)
+        paddedHex = Right(New String("0"c, 12) & hexText, 12)
 
         katSayi = 1
         deger02 = 1
         Do While deger02 <= 12
-            ' leN(n) holds 16^(n-1), from leN(1) = 1 up to leN(12) = 16^11.
-            leN(deger02) = katSayi
-            katSayi = leN(deger02) * 16
+            ' powers(n) holds 16^(n-1), from powers(1) = 1 up to powers(12) = 16^11.
+            powers(deger02) = katSayi
+            katSayi = powers(deger02) * 16
             deger02 = deger02 + 1
         Loop
 
@@ -293,17 +292,17 @@ Module LicenseHelper
         Do While deger02 >= 1
             ' katSayi walks the text left to right while deger02 counts powers down. Example: "1A"
             ' gives 1*16 + 10 = 26.
-            If Mid(FucTmp, CInt(katSayi), 1) <> "0" Then
+            If Mid(paddedHex, CInt(katSayi), 1) <> "0" Then
                 ' InStr's position in the table is the digit's value. A character not in the table
                 ' counts as 0.
-                ExtArr = InStr(1, ByteV, Mid(FucTmp, CInt(katSayi), 1), CompareMethod.Binary)
-                deger1 = deger1 + (leN(deger02) * ExtArr)
+                digitValue = InStr(1, hexDigits, Mid(paddedHex, CInt(katSayi), 1), CompareMethod.Binary)
+                total = total + (powers(deger02) * digitValue)
             End If
             katSayi = katSayi + 1
             deger02 = deger02 - 1
         Loop
 
-        HexToNum = deger1
+        HexToNum = total
 
     End Function
 #End Region
@@ -415,10 +414,10 @@ Module LicenseHelper
         Dim currentChar As String
 
         Dim charIndex As Integer
-        Dim FucTmp As String
+        Dim digits As String
         Dim letters As String
 
-        FucTmp = ""
+        digits = ""
         letters = ""
         currentChar = ""
         For charIndex = 1 To Len(code)
@@ -427,7 +426,7 @@ Module LicenseHelper
             ' Digits go to one list and letters to another. Lowercase letters are uppercased, and
             ' every other character is dropped.
             If Asc(currentChar) >= Asc("0") And Asc(currentChar) <= Asc("9") Then
-                FucTmp = FucTmp & currentChar
+                digits = digits & currentChar
             ElseIf currentChar >= "A" And currentChar <= "Z" Then
                 letters = letters & currentChar
             ElseIf currentChar >= "a" And currentChar <= "z" Then
@@ -438,7 +437,7 @@ Module LicenseHelper
         ' Letters come first, then the digits in coded form. Only the first 15 digits are used,
         ' which a Double holds exactly. No digits give Val("") = 0. Example: "ab-12c3" gives "ABC"
         ' plus the coding of 123.
-        NormalizeLicenseCode = letters & NumToAbc(Val(Mid(FucTmp, 1, 15)), 0)
+        NormalizeLicenseCode = letters & NumToAbc(Val(Mid(digits, 1, 15)), 0)
     End Function
 End Module
 End Namespace
