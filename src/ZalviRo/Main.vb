@@ -70,7 +70,6 @@ Public Module Main
     End Enum
 
     Public Function PastDasIntoString(ByVal ParaString1 As String, ByVal ParaPastFormat As String, Optional ByVal ParaPadChar As String = "") As String
-        Dim ID As String
         Dim Index1 As Int16
         Dim Str1 As String
         Dim Str2 As String
@@ -94,9 +93,7 @@ Public Module Main
             Str1 = Left(Str1, Len(Str1) - 1)
         End If
 
-        ID = Str1
-
-        Return ID
+        Return Str1
 
     End Function
 
@@ -137,7 +134,6 @@ Public Module Main
 
     Public Function AbcToNum(ByVal String1 As String) As Double
         Dim Index1 As Integer
-        Dim Num1 As Double
         Dim ABN As Decimal
 
 
@@ -146,12 +142,10 @@ Public Module Main
 
         For Index1 = 1 To Len(String1)
 
-            ABN = CDec(CDbl(ABN) + (Asc(Mid(String1, Index1, 1)) - 65) * (26 ^ (Index1 - 1)))
+            ABN = CDec(ABN + (Asc(Mid(String1, Index1, 1)) - 65) * (26 ^ (Index1 - 1)))
 
         Next Index1
-        Num1 = CDbl(ABN)
-
-        Return Num1
+        Return ABN
     End Function
 
     ''' <summary>
@@ -160,7 +154,6 @@ Public Module Main
     ''' </summary>
     Public Function DecToBin(ByVal DecVal As Double, ByVal Width As String) As String
         Dim Q(20) As Double
-        Dim BinVal As String
         Dim Temp As String
         Dim DecV As Double
         Dim Index1 As Int16
@@ -185,9 +178,7 @@ Public Module Main
             End If
         Next Index1
 
-        BinVal = Microsoft.VisualBasic.Right(Temp, CInt(Width))
-
-        Return BinVal
+        Return Microsoft.VisualBasic.Right(Temp, CInt(Width))
 
     End Function
 
@@ -257,7 +248,6 @@ Public Module Main
 
     Public Function A256ToNum(ByVal String1 As String) As Double
         Dim Index1 As Integer
-        Dim Num1 As Double
         Dim ABN As Decimal
 
 
@@ -265,13 +255,11 @@ Public Module Main
 
         For Index1 = 1 To Len(String1)
 
-            ABN = CDec(CDbl(ABN) + (Asc(Mid(String1, Index1, 1))) * (256 ^ (Index1 - 1)))
+            ABN = CDec(ABN + (Asc(Mid(String1, Index1, 1))) * (256 ^ (Index1 - 1)))
 
         Next Index1
         ' The result is a Double, so values above 2^53 are not exact.
-        Num1 = CDbl(ABN)
-
-        Return Num1
+        Return ABN
     End Function
 
 End Module
