@@ -5,19 +5,15 @@ Module LicenseHelper
 
     Public Const NotFoundToken As String = "ABABABABAB"
 
-    Public BaseBoardSerial As String
-    Public HddSerial As String
-    Public ProcessorId As String
     Public MacAddress As String
     Public HardwareLabel As BASEBORD_HDD_PROC_MAC_LABEL = BASEBORD_HDD_PROC_MAC_LABEL.E_NONE
-    Public SerialNumber As String
     Public DefaultRadix As Double
     Public MessageCaption As String
     Public LastErrorMessage As String = ""
     Public LastWarningMessage As String = ""
     Public DefaultPrecision As Double = 100
 
-#Region "Plc Commands"
+#Region "Information files"
 
 
     '/******************************************************************/

@@ -539,7 +539,6 @@ Public Class CopyController
         returnCode5 = LicenseKeys.ParseKey20(pMIDCode2, mProgramID1, pUniqueID, pUniqueID_Type, pSoftwareID, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence1)
 
         M_UnProtectMID2 = returnCode5
-        Exit Function
 
     End Function
 
@@ -579,7 +578,6 @@ Public Class CopyController
         ActivationCode2 = LicenseKeys.ComposeKeyWithSuffix(mProgramID2, MidCode2, UniqueID2, SoftwareID2, pExtraCharacter, LicenseHelper.DefaultPrecision, mSequence2)
 
         M_GetAct2 = PastDasIntoString(ActivationCode2, "4555", "")
-        Exit Function
 
     End Function
 
@@ -825,7 +823,6 @@ Public Class CopyController
         returnCode5 = LicenseKeys.ParseFixedWidthKey(pMIDCode, mProgramID, pSoftwareID, pExtraCharacter, pExtraCharacterWidth, LicenseHelper.DefaultPrecision, mSequence)
 
         M_UnProtectMID4 = returnCode5
-        Exit Function
 
     End Function
 
@@ -924,8 +921,7 @@ Public Class CopyController
     Public Function M_GetHDDDSerialNo(ByRef Ret_IDE_DRIVE_NUMBER As Int16, ByRef Ret_HDDModuleNo As String) As String
         Dim MySecondVer As Boolean = False
         Dim HDDSerialNoCollection1 As ArrayList = Nothing
-        M_GetHDDDSerialNo = HardwareInfo.GetHddSerial(MySecondVer, HDDSerialNoCollection1)
-        Return M_GetHDDDSerialNo
+        Return HardwareInfo.GetHddSerial(MySecondVer, HDDSerialNoCollection1)
 
     End Function
 
