@@ -99,7 +99,7 @@ Public Module Main
 
     Public Function NumToAbc(ByVal Value1 As Decimal, Optional ByVal PadWidth As Integer = 0) As String
         Dim Bpos As Decimal
-        Dim Vl1 As Decimal
+        Dim placeValue As Decimal
         Dim Temp As String
         Dim Str1 As String
 
@@ -108,10 +108,10 @@ Public Module Main
         ' Base 26 with A as zero, at most 11 digits, leading zeros omitted: 27 gives "BB" and 0
         ' gives "".
         For Bpos = 11 To 1 Step -1
-            Vl1 = CDec(26 ^ (Bpos - 1))
-            If (Value1 >= Vl1) Then
-                Dim Digit As Decimal = Int(Value1 / Vl1)
-                Value1 = Value1 - (Vl1 * Digit)
+            placeValue = CDec(26 ^ (Bpos - 1))
+            If (Value1 >= placeValue) Then
+                Dim Digit As Decimal = Int(Value1 / placeValue)
+                Value1 = Value1 - (placeValue * Digit)
                 Temp += Chr(CInt(65 + Digit))
             Else
                 If (Temp <> "") Then
@@ -134,7 +134,7 @@ Public Module Main
 
     Public Function AbcToNum(ByVal String1 As String) As Double
         Dim Index1 As Integer
-        Dim ABN As Decimal
+        Dim total As Decimal
 
 
         ' Leading "A" characters add nothing, so padded codes read back to the same number.
@@ -142,10 +142,10 @@ Public Module Main
 
         For Index1 = 1 To Len(String1)
 
-            ABN = CDec(ABN + (Asc(Mid(String1, Index1, 1)) - 65) * (26 ^ (Index1 - 1)))
+            total = CDec(total + (Asc(Mid(String1, Index1, 1)) - 65) * (26 ^ (Index1 - 1)))
 
         Next Index1
-        Return ABN
+        Return total
     End Function
 
     ''' <summary>
@@ -215,17 +215,17 @@ Public Module Main
 
     Public Function NumToA256(ByVal Value1 As Decimal, Optional ByVal PadWidth As Integer = 0) As String
         Dim Bpos As Decimal
-        Dim Vl1 As Decimal
+        Dim placeValue As Decimal
         Dim Temp As String
         Dim Str1 As String
 
 
         Temp = ""
         For Bpos = 11 To 1 Step -1
-            Vl1 = CDec(256 ^ (Bpos - 1))
-            If (Value1 >= Vl1) Then
-                Dim Digit As Decimal = Int(Value1 / Vl1)
-                Value1 = Value1 - (Vl1 * Digit)
+            placeValue = CDec(256 ^ (Bpos - 1))
+            If (Value1 >= placeValue) Then
+                Dim Digit As Decimal = Int(Value1 / placeValue)
+                Value1 = Value1 - (placeValue * Digit)
                 ' Chr and Asc map codes above 127 through the system ANSI code page, so both ends
                 ' need the same one.
                 Temp += Chr(CInt(Digit))
@@ -248,18 +248,18 @@ Public Module Main
 
     Public Function A256ToNum(ByVal String1 As String) As Double
         Dim Index1 As Integer
-        Dim ABN As Decimal
+        Dim total As Decimal
 
 
         String1 = StrReverse(String1)
 
         For Index1 = 1 To Len(String1)
 
-            ABN = CDec(ABN + (Asc(Mid(String1, Index1, 1))) * (256 ^ (Index1 - 1)))
+            total = CDec(total + (Asc(Mid(String1, Index1, 1))) * (256 ^ (Index1 - 1)))
 
         Next Index1
         ' The result is a Double, so values above 2^53 are not exact.
-        Return ABN
+        Return total
     End Function
 
 End Module
